@@ -1,0 +1,86 @@
+Public Class OverWriteWin
+
+    Private Sub OverWriteWin_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        RemoveControl()
+    End Sub
+
+    Public Sub RemoveControl()
+        BackupKey.Text = "バックアップ(&B)"
+        BackupKey.Width = MainCode.Control.BUTTONWIDTH
+        BackupKey.Height = MainCode.Control.BUTTONHEIGHT
+
+        DLabel.Text = BackupKey.Text
+        ' DLabel is hidden and auto-sized, so after its Text is set its Width is the drawn width
+        ' of the caption; the button grows to that width plus a margin on each side.
+        If DLabel.Width + MainCode.Control.FORMMARGIN * 2 >= MainCode.Control.BUTTONWIDTH Then
+            BackupKey.Width = DLabel.Width + MainCode.Control.FORMMARGIN * 2
+        End If
+
+        NoCopyKey.Text = "コピーしない(&N)"
+        NoCopyKey.Width = MainCode.Control.BUTTONWIDTH
+        NoCopyKey.Height = MainCode.Control.BUTTONHEIGHT
+        DLabel.Text = NoCopyKey.Text
+        If DLabel.Width + MainCode.Control.FORMMARGIN * 2 >= MainCode.Control.BUTTONWIDTH Then
+            NoCopyKey.Width = DLabel.Width + MainCode.Control.FORMMARGIN * 2
+        End If
+
+        OverWriteKey.Text = "上書きする(&O)"
+        OverWriteKey.Width = MainCode.Control.BUTTONWIDTH
+        OverWriteKey.Height = MainCode.Control.BUTTONHEIGHT
+        DLabel.Text = OverWriteKey.Text
+        If DLabel.Width + MainCode.Control.FORMMARGIN * 2 >= MainCode.Control.BUTTONWIDTH Then
+            OverWriteKey.Width = DLabel.Width + MainCode.Control.FORMMARGIN * 2
+        End If
+
+        pobjMF.ControlMove(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN * 2), -1)
+        pobjMF.ControlMove(InfoLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, DLabel.Height * 8)
+        ' Height is Integer, so FORMMARGIN / 2 is rounded to even: a margin of 5 adds 2, a margin
+        ' of 7 adds 4.
+        InfoPanel.Height = InfoLabel.Top + InfoLabel.Height + (MainCode.Control.FORMMARGIN / 2)
+        ' Each control below is placed from the bottom of the one above it, so this order must be
+        ' kept.
+        pobjMF.ControlMove(Label3, InfoPanel.Left, InfoPanel.Top + InfoPanel.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
+        SFileTitle.Text = "新しくコピーするファイル"
+        pobjMF.ControlMove(SFileTitle, InfoPanel.Left, Label3.Top + Label3.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, -1)
+        pobjMF.ControlMove(SFilename, SFileTitle.Left, SFileTitle.Top + SFileTitle.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        pobjMF.ControlMove(SFileInfo, SFilename.Left, SFilename.Top + SFilename.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+
+        pobjMF.ControlMove(Label1, SFileInfo.Left, SFileInfo.Top + SFileInfo.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
+        DFileTitle.Text = "既に存在するファイル"
+        pobjMF.ControlMove(DFileTitle, Label1.Left, Label1.Top + Label1.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, -1)
+        pobjMF.ControlMove(DFilename, DFileTitle.Left, DFileTitle.Top + DFileTitle.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        pobjMF.ControlMove(DFileInfo, DFilename.Left, DFilename.Top + DFilename.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+
+        pobjMF.ControlMove(Label2, DFileInfo.Left, DFileInfo.Top + DFileInfo.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
+
+        ' Buttons are lined up from the right edge leftward, so all three widths must be final
+        ' before this point.
+        pobjMF.ControlMove(BackupKey, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN + BackupKey.Width), Label2.Top + Label2.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        pobjMF.ControlMove(NoCopyKey, BackupKey.Left - (NoCopyKey.Width + (MainCode.Control.FORMMARGIN / 2)), BackupKey.Top, -1, -1)
+        pobjMF.ControlMove(OverWriteKey, NoCopyKey.Left - (OverWriteKey.Width + (MainCode.Control.FORMMARGIN / 2)), NoCopyKey.Top, -1, -1)
+        ' Form Height includes the title bar, so its height is added to the client layout height.
+        Me.Height = BackupKey.Top + BackupKey.Height + MainCode.Control.FORMMARGIN + (MainCode.Control.FORMMARGIN / 2) + pobjMF.GetTitleHeight()
+
+    End Sub
+
+    Private Sub OverWriteKey_Click(sender As Object, e As EventArgs) Handles OverWriteKey.Click
+        ' 1 records overwrite; NoCopyKey sets 2 and BackupKey sets 3.
+        pintOverWriteResult = 1
+        Me.Close()
+
+    End Sub
+
+    Private Sub NoCopyKey_Click(sender As Object, e As EventArgs) Handles NoCopyKey.Click
+        pintOverWriteResult = 2
+        Me.Close()
+
+    End Sub
+
+    Private Sub BackupKey_Click(sender As Object, e As EventArgs) Handles BackupKey.Click
+        pintOverWriteResult = 3
+        Me.Close()
+
+    End Sub
+
+
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' This module is empty and declares no members of its own.
+''' </summary>
+Module modForm
+
+
+End Module
