@@ -13,8 +13,8 @@ Public Class CopyWin
     Private Sub CopyWin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'コントロールの表示位置
-        pobjMF.ControlMove(CopyFileName, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, -1, -1)
-        pobjMF.ControlMove(PB, CopyFileName.Left, CopyFileName.Top + CopyFileName.Height + MainCode.Control.FORMMARGIN / 2, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, MainCode.Control.FORMMARGIN * 2)
+        MainCode.Control.Move(CopyFileName, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, -1, -1)
+        MainCode.Control.Move(PB, CopyFileName.Left, CopyFileName.Top + CopyFileName.Height + MainCode.Control.FORMMARGIN / 2, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, MainCode.Control.FORMMARGIN * 2)
         CancelKey.Text = "キャンセル"
         CancelKey.Width = MainCode.Control.BUTTONWIDTH
         CopyFileName.Text = CancelKey.Text
@@ -27,10 +27,10 @@ Public Class CopyWin
 
         ' The label was only used to measure the caption and is cleared before showing file names.
         CopyFileName.Text = ""
-        pobjMF.ControlMove(CancelKey, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN + CancelKey.Width), PB.Top + PB.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+        MainCode.Control.Move(CancelKey, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN + CancelKey.Width), PB.Top + PB.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
 
         'フォームの高さ
-        Me.Height = CancelKey.Top + CancelKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + pobjMF.GetTitleHeight
+        Me.Height = CancelKey.Top + CancelKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
 
         ' Esc triggers CancelKey, which only sets the cancel flag.
         Me.CancelButton = CancelKey

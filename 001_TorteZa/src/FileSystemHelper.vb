@@ -4,8 +4,8 @@
 ''' </summary>
 Public Class FileSystemHelper
 
-    Private Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" (ByVal _
-lpExistingFileName As String, ByVal lpNewFileName As String, ByVal _
+    Private Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" (<MarshalAs(UnmanagedType.LPStr)> ByVal _
+lpExistingFileName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpNewFileName As String, ByVal _
 dwFlags As Integer) _
 As Integer
 

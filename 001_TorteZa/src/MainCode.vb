@@ -65,6 +65,7 @@ Partial Module MainCode
     Public pclsREG As New RegistryHelper
     Public Files2 As New FileSystemHelper
     Public Control As New clsControl
+    Public pclsFS As New clsFileSystem
 
     Public pstrRunPath As String
     Public pstrSetupPath As String
@@ -443,7 +444,7 @@ NEXTPROC:
 
         Select Case AppTitle
             Case APPTITLE_FOR_HMNETEX
-                strSaveDatFilepath = pstrSystemFolder & "\HEInst.dat"
+                strSaveDatFilepath = pstrSystemFolder & "\HEInst.pdb"
                 strSaveCurrentUserRegSection = "Software\Evdeza\hmnetex\Config"
                 strSaveLocalMachineRegSection = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\hmnetex"
         End Select
@@ -466,5 +467,151 @@ NEXTPROC:
         End With
 
     End Sub
+
+    ''' <summary>
+    ''' Appends one line to the setup log in Shift-JIS, with no time stamp.
+    ''' </summary>
+    Public Sub InfoLog(ByVal Message As String)
+        Files2.TextFileWrite(pstrSetupLogFilename, Message & vbCrLf, True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+    End Sub
+
+    ''' <summary>
+    ''' Args(1) is the hive, Args(2) the key and Args(3) an optional value name. A value name
+    ''' deletes that value; without one the whole key is deleted.
+    ''' </summary>
+    Public Sub RemoveReg(ByVal Args() As String)
+        Dim strKey As String = Args(2)
+        Dim intPos As Integer
+
+        With pclsREG
+            Select Case UCase(Args(1))
+                Case "HKEY_CURRENT_USER"
+                    .HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
+                Case "HKEY_LOCAL_MACHINE"
+                    .HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
+                Case "HKEY_USERS"
+                    .HKEY = RegistryHelper.REGTOPKEY.HKEY_USERS
+                Case Else
+                    Exit Sub
+            End Select
+
+            If UBound(Args) >= 3 AndAlso Args(3) <> "" Then
+                .SubKey = strKey
+                .DeleteKey(Args(3))
+            Else
+                intPos = InStrRev(strKey, "\")
+                If intPos = 0 Then Exit Sub
+                .SubKey = Left(strKey, intPos - 1)
+                .DeleteSubKey(Mid(strKey, intPos + 1))
+            End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Removes this product's uninstall entry. Before AppKey is known, the entry is the one
+    ''' whose UninstallString names the setup log.
+    ''' </summary>
+    Public Sub DeleteUninstallReg()
+        Const UNINSTALLSECTION As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall"
+        Dim strSubkeys() As String = New String() {}
+        Dim strUninstallString As String = ""
+        Dim strAppKey As String = psttSetup.AppKey
+        Dim intI As Integer
+
+        With pclsREG
+            .HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
+            If strAppKey = "" And pstrSetupLogFilename <> "" Then
+                .SubKey = UNINSTALLSECTION
+                .GetSubkeys(strSubkeys)
+                For intI = 0 To strSubkeys.Length - 1
+                    .SubKey = UNINSTALLSECTION & "\" & strSubkeys(intI)
+                    .GetValue("UninstallString", "", strUninstallString)
+                    If InStr(1, strUninstallString, pstrSetupLogFilename, CompareMethod.Text) <> 0 Then
+                        strAppKey = strSubkeys(intI)
+                        Exit For
+                    End If
+                Next
+            End If
+            If strAppKey = "" Then Exit Sub
+
+            .SubKey = UNINSTALLSECTION
+            .DeleteSubKey(strAppKey)
+        End With
+        ClearSWData(psttSetup.AppTitle)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the password saved by SaveSWPass back into the registry values that ClearSWData
+    ''' removes. Titles without saved data are left alone.
+    ''' </summary>
+    Public Sub SetSWCode(ByVal AppTitle As String)
+        Dim strSaveDatFilepath As String = ""
+        Dim strSaveCurrentUserRegSection As String = ""
+        Dim strSaveLocalMachineRegSection As String = ""
+        Dim strCode As String
+
+        Select Case AppTitle
+            Case APPTITLE_FOR_HMNETEX
+                strSaveDatFilepath = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.SystemFolder, True) & "\HEInst.pdb"
+                strSaveCurrentUserRegSection = "Software\Evdeza\hmnetex\Config"
+                strSaveLocalMachineRegSection = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\hmnetex"
+            Case Else
+                Exit Sub
+        End Select
+
+        If Not Files2.CheckFile(strSaveDatFilepath) Then Exit Sub
+        Try
+            strCode = System.Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(My.Computer.FileSystem.ReadAllBytes(strSaveDatFilepath), Nothing, DataProtectionScope.LocalMachine))
+        Catch ex As Exception
+            Exit Sub
+        End Try
+        strCode = pclsSYSTEM.ConvPassword2(strCode, clsSystem.PasswordCipherMode.ENCODE)
+
+        With pclsREG
+            .HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
+            .SubKey = strSaveCurrentUserRegSection
+            .SetValue("UninstallKey", strCode)
+
+            .HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
+            .SubKey = strSaveLocalMachineRegSection
+            .SetValue("UninstallKey", strCode)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Mode 0 is the install and 1 the uninstall. When the product's window is open, the user is
+    ''' asked to let it close; False means the setup must end.
+    ''' </summary>
+    Public Function CheckRunApp(ByVal Mode As Integer, ByVal AppTitle As String, ByVal SetupFilename As String) As Boolean
+        Dim hwnd As Integer
+        Dim strMsg As String
+        Dim intStartTick As Integer
+
+        Select Case AppTitle
+            Case APPTITLE_FOR_TKCSYNC, APPTITLE_FOR_HMREMINDER
+            Case Else
+                Return True
+        End Select
+
+        hwnd = FindWindow(Nothing, AppTitle)
+        If hwnd = 0 Then Return True
+
+        strMsg = AppTitle & "が動作中です。" & IIf(Mode = 0, "インストール", "アンインストール") & "のために今すぐ終了させてもよろしいですか？"
+        If MsgBoxResult.Yes <> MsgBox(strMsg, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, My.Application.Info.Title) Then
+            Return False
+        End If
+
+        SendMessageTimeout(hwnd, WM_CLOSE, 0, 0, SMTO_ABORTIFHUNG Or SMTO_BLOCK, 500, 0)
+        intStartTick = GetTickCount()
+        While IsWindow(hwnd) <> 0
+            If (GetTickCount() - intStartTick) >= 15000 Then
+                strMsg = AppTitle & " の終了に失敗しました。手動で終了させてから、もう一度実行してください。"
+                MsgBox(strMsg, MsgBoxStyle.Critical, My.Application.Info.Title)
+                Return False
+            End If
+            Sleep(100)
+        End While
+        Return True
+    End Function
 
 End Module

@@ -119,9 +119,9 @@ Partial Public Class MainWin
         InstallPanel.Visible = False
         UnInstallPanel.Visible = False
         InfoPanel.Visible = False
-        pobjMF.ControlMove(InstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
-        pobjMF.ControlMove(UnInstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
-        pobjMF.ControlMove(InfoPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
+        MainCode.Control.Move(InstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
+        MainCode.Control.Move(UnInstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
+        MainCode.Control.Move(InfoPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
 
         '***** コマンドライン情報を用意する *****
         strCmdArgs = My.Application.CommandLineArgs
@@ -181,29 +181,29 @@ Partial Public Class MainWin
                     End If
                 End If
 
-                pobjMF.ControlMove(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, InstallPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, 120)
+                MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, InstallPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, 120)
                 MessageLabel.BorderStyle = BorderStyle.None
-                pobjMF.ControlMove(MessageLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, MainPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
+                MainCode.Control.Move(MessageLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, MainPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
 
                 FolderGB.Text = "インストール先フォルダ(&A):"
-                pobjMF.ControlMove(FolderGB, Me.MainPanel.Left, Me.MainPanel.Top + Me.MainPanel.Height + MainCode.Control.FORMMARGIN / 2, Me.MainPanel.Width, -1)
+                MainCode.Control.Move(FolderGB, Me.MainPanel.Left, Me.MainPanel.Top + Me.MainPanel.Height + MainCode.Control.FORMMARGIN / 2, Me.MainPanel.Width, -1)
                 FolderKey.Text = "フォルダの変更(&C)"
                 DummyLabel.Text = FolderKey.Text
                 FolderKey.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN * 2
-                pobjMF.ControlMove(FolderKey, FolderGB.ClientRectangle.Width - (FolderKey.Width + MainCode.Control.FORMMARGIN / 2), MainCode.Control.FORMMARGIN, -1, MainCode.Control.BUTTONHEIGHT)
+                MainCode.Control.Move(FolderKey, FolderGB.ClientRectangle.Width - (FolderKey.Width + MainCode.Control.FORMMARGIN / 2), MainCode.Control.FORMMARGIN, -1, MainCode.Control.BUTTONHEIGHT)
 
                 FolderGB.Height = FolderKey.Top + FolderKey.Height + MainCode.Control.FORMMARGIN / 2
-                pobjMF.ControlMove(InstallFolder, MainCode.Control.FORMMARGIN / 2, (FolderKey.Height - InstallFolder.Height) / 2 + FolderKey.Top, FolderKey.Left - MainCode.Control.FORMMARGIN, -1)
+                MainCode.Control.Move(InstallFolder, MainCode.Control.FORMMARGIN / 2, (FolderKey.Height - InstallFolder.Height) / 2 + FolderKey.Top, FolderKey.Left - MainCode.Control.FORMMARGIN, -1)
 
                 HMPVOptPanel.Visible = False
                 MenuOpt.Text = "スタートメニューに登録する(&M)"
-                pobjMF.ControlMove(MenuOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                MainCode.Control.Move(MenuOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
 
                 StartupOpt.Text = "スタートアップに登録する(&P)"
-                pobjMF.ControlMove(StartupOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                MainCode.Control.Move(StartupOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
 
                 ShortcutOpt.Text = "デスクトップにショートカットアイコンを作成する(&I)"
-                pobjMF.ControlMove(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                MainCode.Control.Move(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
 
                 CancelKey.Text = "終了"
                 CancelKey.Enabled = False
@@ -211,7 +211,7 @@ Partial Public Class MainWin
                 DummyLabel.Text = CancelKey.Text
                 CancelKey.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
                 If CancelKey.Width < MainCode.Control.BUTTONWIDTH Then CancelKey.Width = MainCode.Control.BUTTONWIDTH
-                pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
 
                 OkKey.Text = "インストール開始(&S)"
                 OkKey.Enabled = False
@@ -219,15 +219,15 @@ Partial Public Class MainWin
                 DummyLabel.Text = OkKey.Text
                 OkKey.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
                 If OkKey.Width < MainCode.Control.BUTTONWIDTH Then OkKey.Width = MainCode.Control.BUTTONWIDTH
-                pobjMF.ControlMove(OkKey, CancelKey.Left - (OkKey.Width + MainCode.Control.FORMMARGIN / 2), CancelKey.Top, -1, MainCode.Control.BUTTONHEIGHT)
+                MainCode.Control.Move(OkKey, CancelKey.Left - (OkKey.Width + MainCode.Control.FORMMARGIN / 2), CancelKey.Top, -1, MainCode.Control.BUTTONHEIGHT)
 
                 ' The form height is set again later, once the final button position is known.
-                Me.Height = OkKey.Top + OkKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + pobjMF.GetTitleHeight()
+                Me.Height = OkKey.Top + OkKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
                 Me.AcceptButton = OkKey
                 Me.CancelButton = CancelKey
                 InstallPanel.Visible = True
-                pobjMF.ControlMove(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
-                pobjMF.ControlMove(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
+                MainCode.Control.Move(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                MainCode.Control.Move(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
                 InfoLabel.Text = "ファイルのコピー中..."
 
                 ' MenuItem(1) is the first entry, because index 0 is never used. An empty first
@@ -295,40 +295,40 @@ Partial Public Class MainWin
                 If MenuOpt.Visible = True Then
                     If StartupOpt.Visible = True Then
                         If ShortcutOpt.Visible = False Then
-                            pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
                         End If
                     Else
                         If ShortcutOpt.Visible = True Then
-                            pobjMF.ControlMove(ShortcutOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            MainCode.Control.Move(ShortcutOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
                         Else
-                            pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
                         End If
                     End If
                 Else
                     If StartupOpt.Visible = True Then
                         If ShortcutOpt.Visible = True Then
-                            pobjMF.ControlMove(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            pobjMF.ControlMove(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            MainCode.Control.Move(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                            MainCode.Control.Move(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
                         Else
-                            pobjMF.ControlMove(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            MainCode.Control.Move(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
                         End If
                     Else
                         If ShortcutOpt.Visible = True Then
-                            pobjMF.ControlMove(ShortcutOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            MainCode.Control.Move(ShortcutOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
                         Else
-                            pobjMF.ControlMove(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
                         End If
                     End If
                 End If
 
-                pobjMF.ControlMove(OkKey, CancelKey.Left - (OkKey.Width + MainCode.Control.FORMMARGIN / 2), CancelKey.Top, -1, MainCode.Control.BUTTONHEIGHT)
-                Me.Height = OkKey.Top + OkKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + pobjMF.GetTitleHeight()
-                pobjMF.ControlMove(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
-                pobjMF.ControlMove(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
+                MainCode.Control.Move(OkKey, CancelKey.Left - (OkKey.Width + MainCode.Control.FORMMARGIN / 2), CancelKey.Top, -1, MainCode.Control.BUTTONHEIGHT)
+                Me.Height = OkKey.Top + OkKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
+                MainCode.Control.Move(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                MainCode.Control.Move(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
 
                 InstallFolder.Text = ConvMacro(psttSetup.InstallPath)
 
@@ -346,7 +346,7 @@ Partial Public Class MainWin
 
                 If psttSetup.AddinFlg Then
                     If Not CheckHidemaru(0) Then
-                        pobjMF.ControlMove(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                        MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
                         MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                         MessageLabel.Text = "インストールの終了処理を行っています。"
                         InstallFolder.Enabled = False
@@ -360,7 +360,7 @@ Partial Public Class MainWin
                     Select Case psttSetup.AppTitle
                         Case "秀丸アドレス帳シンクロナイザ"
                             If Not CheckRunApp(0, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                                pobjMF.ControlMove(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                                MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
                                 MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                                 MessageLabel.Text = "インストールの終了処理を行っています。"
                                 InstallFolder.Enabled = False
@@ -375,7 +375,7 @@ Partial Public Class MainWin
                     End Select
                 Else
                     If Not CheckRunApp(0, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                        pobjMF.ControlMove(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                        MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
                         MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                         MessageLabel.Text = "インストールの終了処理を行っています。"
                         InstallFolder.Enabled = False
@@ -432,31 +432,31 @@ Partial Public Class MainWin
 
             Case "/uninstall"
                 ''***** インストール情報ファイルからインストール用の情報を取得する *****
-                pobjMF.ControlMove(SubPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, 120)
+                MainCode.Control.Move(SubPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, 120)
                 MessageLabel2.BorderStyle = BorderStyle.None
-                pobjMF.ControlMove(MessageLabel2, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, SubPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, SubPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
+                MainCode.Control.Move(MessageLabel2, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, SubPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, SubPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
                 CancelKey2.Text = "キャンセル"
                 DummyLabel.Text = CancelKey2.Text
                 CancelKey2.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
 
                 If CancelKey2.Width < MainCode.Control.BUTTONWIDTH Then CancelKey2.Width = MainCode.Control.BUTTONWIDTH
-                pobjMF.ControlMove(CancelKey2, Me.ClientRectangle.Width - (CancelKey2.Width + MainCode.Control.FORMMARGIN), SubPanel.Top + SubPanel.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                MainCode.Control.Move(CancelKey2, Me.ClientRectangle.Width - (CancelKey2.Width + MainCode.Control.FORMMARGIN), SubPanel.Top + SubPanel.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
 
                 OkKey2.Text = "アンインストールの実行(&U)"
                 DummyLabel.Text = OkKey2.Text
                 OkKey2.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
 
                 If OkKey2.Width < MainCode.Control.BUTTONWIDTH Then OkKey2.Width = MainCode.Control.BUTTONWIDTH
-                pobjMF.ControlMove(OkKey2, CancelKey2.Left - (OkKey2.Width + MainCode.Control.FORMMARGIN / 2), CancelKey2.Top, -1, MainCode.Control.BUTTONHEIGHT)
-                Me.Height = OkKey2.Top + OkKey2.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + pobjMF.GetTitleHeight()
+                MainCode.Control.Move(OkKey2, CancelKey2.Left - (OkKey2.Width + MainCode.Control.FORMMARGIN / 2), CancelKey2.Top, -1, MainCode.Control.BUTTONHEIGHT)
+                Me.Height = OkKey2.Top + OkKey2.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
                 Me.AcceptButton = OkKey2
                 Me.CancelButton = CancelKey2
 
                 UnInstallPanel.Visible = True
                 InstallPanel.Visible = False
                 InfoPanel.Visible = False
-                pobjMF.ControlMove(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
-                pobjMF.ControlMove(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
+                MainCode.Control.Move(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                MainCode.Control.Move(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
                 ReDim psttSetup.Files(1000)
                 ReDim psttSetup.Regs(1000)
                 ReDim psttSetup.RemoveRegs(1000)
@@ -577,7 +577,7 @@ Partial Public Class MainWin
                     Select Case psttSetup.AppTitle
                         Case "秀丸アドレス帳シンクロナイザ"
                             If Not CheckRunApp(1, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                                pobjMF.ControlMove(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                                MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
                                 MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                                 MessageLabel.Text = "アンインストールの終了処理を行っています。"
                                 InstallFolder.Enabled = False
@@ -592,7 +592,7 @@ Partial Public Class MainWin
                     End Select
                 Else
                     If Not CheckRunApp(1, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                        pobjMF.ControlMove(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                        MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
                         MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                         MessageLabel.Text = "アンインストールの終了処理を行っています。"
                         InstallFolder.Enabled = False
@@ -1786,7 +1786,7 @@ ErrorHandle:
     End Sub
 
     Private Sub MainPanel_Resize(sender As Object, e As EventArgs) Handles MainPanel.Resize
-        pobjMF.ControlMove(MessageLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, MainPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
+        MainCode.Control.Move(MessageLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, MainPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
     End Sub
 
     Private Sub CancelKey_Click(sender As Object, e As EventArgs) Handles CancelKey.Click

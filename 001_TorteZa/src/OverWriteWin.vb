@@ -32,34 +32,34 @@ Public Class OverWriteWin
             OverWriteKey.Width = DLabel.Width + MainCode.Control.FORMMARGIN * 2
         End If
 
-        pobjMF.ControlMove(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN * 2), -1)
-        pobjMF.ControlMove(InfoLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, DLabel.Height * 8)
+        MainCode.Control.Move(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN * 2), -1)
+        MainCode.Control.Move(InfoLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, DLabel.Height * 8)
         ' Height is Integer, so FORMMARGIN / 2 is rounded to even: a margin of 5 adds 2, a margin
         ' of 7 adds 4.
         InfoPanel.Height = InfoLabel.Top + InfoLabel.Height + (MainCode.Control.FORMMARGIN / 2)
         ' Each control below is placed from the bottom of the one above it, so this order must be
         ' kept.
-        pobjMF.ControlMove(Label3, InfoPanel.Left, InfoPanel.Top + InfoPanel.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
+        MainCode.Control.Move(Label3, InfoPanel.Left, InfoPanel.Top + InfoPanel.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
         SFileTitle.Text = "新しくコピーするファイル"
-        pobjMF.ControlMove(SFileTitle, InfoPanel.Left, Label3.Top + Label3.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, -1)
-        pobjMF.ControlMove(SFilename, SFileTitle.Left, SFileTitle.Top + SFileTitle.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
-        pobjMF.ControlMove(SFileInfo, SFilename.Left, SFilename.Top + SFilename.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        MainCode.Control.Move(SFileTitle, InfoPanel.Left, Label3.Top + Label3.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, -1)
+        MainCode.Control.Move(SFilename, SFileTitle.Left, SFileTitle.Top + SFileTitle.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        MainCode.Control.Move(SFileInfo, SFilename.Left, SFilename.Top + SFilename.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
 
-        pobjMF.ControlMove(Label1, SFileInfo.Left, SFileInfo.Top + SFileInfo.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
+        MainCode.Control.Move(Label1, SFileInfo.Left, SFileInfo.Top + SFileInfo.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
         DFileTitle.Text = "既に存在するファイル"
-        pobjMF.ControlMove(DFileTitle, Label1.Left, Label1.Top + Label1.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, -1)
-        pobjMF.ControlMove(DFilename, DFileTitle.Left, DFileTitle.Top + DFileTitle.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
-        pobjMF.ControlMove(DFileInfo, DFilename.Left, DFilename.Top + DFilename.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        MainCode.Control.Move(DFileTitle, Label1.Left, Label1.Top + Label1.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, -1)
+        MainCode.Control.Move(DFilename, DFileTitle.Left, DFileTitle.Top + DFileTitle.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        MainCode.Control.Move(DFileInfo, DFilename.Left, DFilename.Top + DFilename.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
 
-        pobjMF.ControlMove(Label2, DFileInfo.Left, DFileInfo.Top + DFileInfo.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
+        MainCode.Control.Move(Label2, DFileInfo.Left, DFileInfo.Top + DFileInfo.Height + (MainCode.Control.FORMMARGIN / 2), InfoPanel.Width, 2)
 
         ' Buttons are lined up from the right edge leftward, so all three widths must be final
         ' before this point.
-        pobjMF.ControlMove(BackupKey, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN + BackupKey.Width), Label2.Top + Label2.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
-        pobjMF.ControlMove(NoCopyKey, BackupKey.Left - (NoCopyKey.Width + (MainCode.Control.FORMMARGIN / 2)), BackupKey.Top, -1, -1)
-        pobjMF.ControlMove(OverWriteKey, NoCopyKey.Left - (OverWriteKey.Width + (MainCode.Control.FORMMARGIN / 2)), NoCopyKey.Top, -1, -1)
+        MainCode.Control.Move(BackupKey, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN + BackupKey.Width), Label2.Top + Label2.Height + (MainCode.Control.FORMMARGIN / 2), -1, -1)
+        MainCode.Control.Move(NoCopyKey, BackupKey.Left - (NoCopyKey.Width + (MainCode.Control.FORMMARGIN / 2)), BackupKey.Top, -1, -1)
+        MainCode.Control.Move(OverWriteKey, NoCopyKey.Left - (OverWriteKey.Width + (MainCode.Control.FORMMARGIN / 2)), NoCopyKey.Top, -1, -1)
         ' Form Height includes the title bar, so its height is added to the client layout height.
-        Me.Height = BackupKey.Top + BackupKey.Height + MainCode.Control.FORMMARGIN + (MainCode.Control.FORMMARGIN / 2) + pobjMF.GetTitleHeight()
+        Me.Height = BackupKey.Top + BackupKey.Height + MainCode.Control.FORMMARGIN + (MainCode.Control.FORMMARGIN / 2) + MainCode.Control.GetFormTitleHeight()
 
     End Sub
 

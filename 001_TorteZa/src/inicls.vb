@@ -4,9 +4,9 @@
 ''' </summary>
 Public Class inicls
     Private Declare Function GetPrivateProfileString Lib "kernel32" Alias _
-        "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal _
-        lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString _
-        As String, ByVal nSize As Int32, ByVal lpFileName As String) As Int32
+        "GetPrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal _
+        lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDefault As String, ByVal lpReturnedString _
+        As String, ByVal nSize As Int32, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Int32
     Private Declare Function WritePrivateProfileString Lib "kernel32" Alias _
         "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal _
         lpKeyName As String, ByVal lpstring As String, ByVal lpFileName As String) _

@@ -12,12 +12,10 @@ Partial Module MainCode
 
     '//秀丸エディタのレジストリキー
     Public Const REGSECTION_HIDEMARUPATH As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\Hidemaru"
-    Public Const REGSECTION_HIDEMARUMAILCONFIG As String = "Software\Hidemaruo\TuruKame\Config"
 
     Public Const REGKEY_UNINSTALLSTRING As String = "UninstallString"
     Public Const REGKEY_TURUKAMEDIR As String = "TuruKameDir"
 
-    Public Const REGSECTION_HIDEMARU_ENV As String = "Software\Hidemaruo\Hidemaru\Env"
     Public Const REGKEY_MACROPATH As String = "MacroPath"
 
     '////セットアップ定義ファイルのセクション　キー

@@ -819,7 +819,7 @@ L1:
         Dim Form As Form
 
         ' マウスがコントロールに乗っているかチェックする
-        Dim P As Point = Control.MousePosition ' マウスのスクリーン座標
+        Dim P As Point = System.Windows.Forms.Control.MousePosition ' マウスのスクリーン座標
 
         CPoint = AControl.PointToClient(P) ' マウス座標をコントロール座標へ
         Dim AA = AControl.Size
@@ -1340,6 +1340,47 @@ eL1:
         Return MyPath
 
     End Function
+
+    ''' <summary>
+    ''' Removes every double quote and then every single quote anywhere in the text, not only at the
+    ''' ends, e.g. it's becomes its.
+    ''' </summary>
+    Public Shared Function CutQuote(ByVal BaseString As String) As String
+        On Error Resume Next
+        Dim strBuf As String
+        Dim lngF As Integer
+        strBuf = BaseString
+        If strBuf = "" Then
+            CutQuote = strBuf
+            Exit Function
+        End If
+        Do
+            lngF = InStr(1, strBuf, """", CompareMethod.Text)
+            If 0 = lngF Then
+                Exit Do
+            ElseIf 1 = lngF Then
+                strBuf = Mid(strBuf, 2)
+            ElseIf lngF = Len(strBuf) Then
+                strBuf = Left(strBuf, Len(strBuf) - 1)
+            Else
+                strBuf = Left(strBuf, lngF - 1) & Mid(strBuf, lngF + 1)
+            End If
+        Loop
+        Do
+            lngF = InStr(1, strBuf, "'", CompareMethod.Text)
+            If 0 = lngF Then
+                Exit Do
+            ElseIf 1 = lngF Then
+                strBuf = Mid(strBuf, 2)
+            ElseIf lngF = Len(strBuf) Then
+                strBuf = Left(strBuf, Len(strBuf) - 1)
+            Else
+                strBuf = Left(strBuf, lngF - 1) & Mid(strBuf, lngF + 1)
+            End If
+        Loop
+        Return strBuf
+    End Function
+
     Public Function GetMyFileInfo(ByVal InfoIndex As GMFI) As String
         On Error Resume Next
         Dim FVI As FileVersionInfo

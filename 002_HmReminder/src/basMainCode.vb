@@ -1938,46 +1938,6 @@ JUMP:
         Return lngCount
     End Function
 
-    ''' <summary>
-    ''' Removes every double quote and then every single quote anywhere in the text, not only at the
-    ''' ends, e.g. it's becomes its.
-    ''' </summary>
-    Private Function CutQuote(ByVal BaseString As String) As String
-        On Error Resume Next
-        Dim strBuf As String
-        Dim lngF As Integer
-        strBuf = BaseString
-        If strBuf = "" Then
-            CutQuote = strBuf
-            Exit Function
-        End If
-        Do
-            lngF = InStr(1, strBuf, """", CompareMethod.Text)
-            If 0 = lngF Then
-                Exit Do
-            ElseIf 1 = lngF Then
-                strBuf = Mid(strBuf, 2)
-            ElseIf lngF = Len(strBuf) Then
-                strBuf = Left(strBuf, Len(strBuf) - 1)
-            Else
-                strBuf = Left(strBuf, lngF - 1) & Mid(strBuf, lngF + 1)
-            End If
-        Loop
-        Do
-            lngF = InStr(1, strBuf, "'", CompareMethod.Text)
-            If 0 = lngF Then
-                Exit Do
-            ElseIf 1 = lngF Then
-                strBuf = Mid(strBuf, 2)
-            ElseIf lngF = Len(strBuf) Then
-                strBuf = Left(strBuf, Len(strBuf) - 1)
-            Else
-                strBuf = Left(strBuf, lngF - 1) & Mid(strBuf, lngF + 1)
-            End If
-        Loop
-        Return strBuf
-    End Function
-
     Public Function SetHotKey(ByVal AForm As Form, ByVal HotKeyID As Integer, ByVal MaskKeyCode As Integer, ByVal KeyCode As Integer) As Boolean
         Return pclsMF.SetHotKey(AForm.Handle, HotKeyID, MaskKeyCode, KeyCode)
     End Function

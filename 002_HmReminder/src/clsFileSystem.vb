@@ -95,7 +95,7 @@ Public Class clsFileSystem
         If by.Length = 0 Then
             CheckFileCode = System.Text.Encoding.GetEncoding(932)
         Else
-            enc = GetCode(by)
+            enc = MyFunction.GetCode(by)
             CheckFileCode = enc
         End If
     End Function
@@ -367,7 +367,7 @@ err_handle:
 
         ' FileInfo is built from the path without the file having to exist, so FolderName and Name
         ' work on names alone. Any property that fails leaves the result as Nothing.
-        Dim fi As FileInfo = My.Computer.FileSystem.GetFileInfo(FileName)
+        Dim fi As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(FileName)
         ' 情報の出力
         Select Case InfoIndex
             Case GFIII.LastWriteTime    'ファイル更新日時
