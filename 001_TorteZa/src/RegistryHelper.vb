@@ -274,6 +274,112 @@ ExitFunc:
 
     End Function
 
+    ' INIファイル(Shift-JIS, CRLF)の値を取得
+    ' Value:  記録されている値(前後の引用符は除く), 無ければDefValue
+    ' 傳回值:  True キーがある
+    Public Function GetINIValue(ByVal Section As String, ByVal Key As String, ByVal DefValue As Object, _
+                                ByRef Value As Object, ByVal FileName As String) As Boolean
+        Dim intHead, intTail, i As Integer
+        Dim objLines As List(Of String) = ReadINILines(FileName, Section, intHead, intTail)
+        Dim strBuf As String
+
+        Value = DefValue
+        For i = intHead + 1 To intTail - 1
+            If INIKeyName(objLines(i)) <> "" AndAlso StrComp(INIKeyName(objLines(i)), Key, CompareMethod.Text) = 0 Then
+                strBuf = Trim(Mid(objLines(i), InStr(objLines(i), "=") + 1))
+                If Len(strBuf) >= 2 AndAlso Left(strBuf, 1) = Right(strBuf, 1) AndAlso (Left(strBuf, 1) = """" Or Left(strBuf, 1) = "'") Then
+                    strBuf = Mid(strBuf, 2, Len(strBuf) - 2)
+                End If
+                Value = strBuf
+                Return True
+            End If
+        Next
+        Return False
+
+    End Function
+
+    ' INIファイルへ値を書き込む
+    ' Key:  Nothingならセクションごと削除
+    ' Value:  Nothingならキーを削除
+    ' QuoteFlg:  Trueなら値を引用符で囲む
+    Public Function SetINIValue(ByVal Section As String, ByVal Key As String, ByVal Value As Object, _
+                                ByVal FileName As String, ByVal QuoteFlg As Boolean) As Boolean
+        Dim intHead, intTail, i As Integer
+        Dim objLines As List(Of String) = ReadINILines(FileName, Section, intHead, intTail)
+        Dim strLine As String = ""
+
+        If Key Is Nothing Then
+            If intHead >= 0 Then objLines.RemoveRange(intHead, intTail - intHead)
+        Else
+            If Value IsNot Nothing Then
+                strLine = Key & "=" & IIf(QuoteFlg, """" & CStr(Value) & """", CStr(Value))
+            End If
+            For i = intHead + 1 To intTail - 1
+                If StrComp(INIKeyName(objLines(i)), Key, CompareMethod.Text) = 0 Then Exit For
+            Next
+            If i < intTail Then
+                objLines.RemoveAt(i)
+                If Value IsNot Nothing Then objLines.Insert(i, strLine)
+            ElseIf Value IsNot Nothing Then
+                If intHead < 0 Then
+                    objLines.Add("[" & Section & "]")
+                    intTail = objLines.Count
+                End If
+                '空行の前に追加
+                Do While intTail - 1 > intHead AndAlso Trim(objLines(intTail - 1)) = ""
+                    intTail = intTail - 1
+                Loop
+                objLines.Insert(intTail, strLine)
+            End If
+        End If
+        IO.File.WriteAllText(FileName, String.Join(vbCrLf, objLines.ToArray()) & IIf(objLines.Count > 0, vbCrLf, ""), Text.Encoding.GetEncoding(932))
+        Return True
+
+    End Function
+
+    ' セクションの「キー=値」行を取得
+    ' Result:  各行の後にNUL, 最後にもう一つNUL
+    ' 傳回值:  True セクションがある
+    Public Function GetINIEnumSection(ByVal Section As String, ByRef Result As String, ByVal FileName As String) As Boolean
+        Dim intHead, intTail, i As Integer
+        Dim objLines As List(Of String) = ReadINILines(FileName, Section, intHead, intTail)
+
+        Result = ""
+        For i = intHead + 1 To intTail - 1
+            If INIKeyName(objLines(i)) <> "" Then Result = Result & Trim(objLines(i)) & vbNullChar
+        Next
+        Result = Result & vbNullChar
+        Return intHead >= 0
+
+    End Function
+
+    ' INIファイルの行と, Sectionの見出し行・次のセクションの見出し行(セクションが無ければ共に-1)
+    Private Function ReadINILines(ByVal FileName As String, ByVal Section As String, _
+                                  ByRef Head As Integer, ByRef Tail As Integer) As List(Of String)
+        Dim objLines As New List(Of String)
+
+        If IO.File.Exists(FileName) Then
+            objLines.AddRange(Split(Replace(IO.File.ReadAllText(FileName, Text.Encoding.GetEncoding(932)), vbCrLf, vbLf), vbLf))
+            If objLines(objLines.Count - 1) = "" Then objLines.RemoveAt(objLines.Count - 1)
+        End If
+        Head = -1
+        For Tail = 0 To objLines.Count - 1
+            If Left(Trim(objLines(Tail)), 1) = "[" Then
+                If Head >= 0 Then Exit For
+                If StrComp(Trim(objLines(Tail)), "[" & Section & "]", CompareMethod.Text) = 0 Then Head = Tail
+            End If
+        Next
+        If Head < 0 Then Tail = -1
+        Return objLines
+
+    End Function
+
+    ' 「キー=値」行のキー名, それ以外の行は""
+    Private Function INIKeyName(ByVal Line As String) As String
+        If InStr(Line, "=") = 0 Or Left(Trim(Line), 1) = "[" Then Return ""
+        Return Trim(Left(Line, InStr(Line, "=") - 1))
+    End Function
+
     Public Property HKEY() As REGTOPKEY
         Get
             HKEY = mhkHKey

@@ -2,8 +2,10 @@ Option Explicit On
 
 Imports HmReminder.clsControl
 Imports HmReminder.clsFileSystem
-Imports HmReminder.clsRegistory
+Imports HmReminder.RegistryHelper
 Imports HmReminder.MyFunction
+Imports FILEDELETEMODE = HmReminder.clsFileSystem.FILEDELETEMODE
+Imports REGTOPKEY = HmReminder.RegistryHelper.REGTOPKEY
 
 ''' <summary>
 ''' Global state for the whole program: Win32 declarations, shared helper objects, settings, the
@@ -40,7 +42,7 @@ Module basMainCode
 
     Public pclsMF As New MyFunction                 'MyFunctionのインスタンス
     Public pclsCONTROL As New clsControl
-    Public pclsREG As New clsRegistory
+    Public pclsREG As New RegistryHelper
     Public pclsFS As New clsFileSystem
     Public pclsTK As New clsTuruKame
     Public pclsSYS As New clsSystem

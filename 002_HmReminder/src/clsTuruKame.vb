@@ -300,14 +300,14 @@ Public Class clsTuruKame
     Public Property LastError As String
         Set(ByVal Value As String)
             ' The key is set on every access rather than assumed from an earlier call.
-            pclsREG.HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
             pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
             pclsREG.SetValue("LastError", Value)
         End Set
         Get
             Dim strBuf As String = ""
 
-            pclsREG.HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
             pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
             If pclsREG.GetValue("LastError", "", strBuf) = False Then
                 Return ""
@@ -321,7 +321,7 @@ Public Class clsTuruKame
         Set(ByVal Value As Boolean)
             Dim lngBuf As Integer = 0
 
-            pclsREG.HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
             pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
             ' Stored as 1 or 0. The Get treats only 1 as True, and any other value or a failed
             ' read as False.
@@ -335,7 +335,7 @@ Public Class clsTuruKame
         Get
             Dim lngBuf As Integer = 0
 
-            pclsREG.HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
             pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
             If pclsREG.GetValue("TransErrClose", "", lngBuf) = False Then
                 Return False
@@ -357,7 +357,7 @@ Public Class clsTuruKame
         Get
             Dim strBuf As String = ""
 
-            pclsREG.HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
             pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
             If pclsREG.GetValue("HomeDir", "", strBuf) = False Then
                 Return ""
@@ -432,7 +432,7 @@ Public Class clsTuruKame
             If pclsFS.CheckFile(strFileList(intListC) & "\account.bin") = True AndAlso _
                pclsFS.CheckFolder(strFileList(intListC) & "\受信") = True Then
 
-                lngBPoint = InStrRev(strFileList(intListC), "\")
+                lngBPoint = InStrRev(Replace(strFileList(intListC), "/", "\"), "\")
                 If lngBPoint <> 0 Then
 
                     ' Only the last path segment, the folder name, is kept.
@@ -517,7 +517,7 @@ Public Class clsTuruKame
 
             DefalutUser = ""
 
-            pclsREG.HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
             pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
             pclsREG.GetValue("DefaultUser", "", strBuf)
 

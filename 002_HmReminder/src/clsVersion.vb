@@ -1,5 +1,14 @@
 Public Class clsVersion
 
+    ''' <summary>
+    ''' CheckNewVersionの戻り値
+    ''' </summary>
+    Public Enum CHECKRET
+        checkError = 0              '失敗
+        checkNewVersionExists = 1   '更新
+        continuation = 2            'キャンセル
+    End Enum
+
     '''<summary>
     ''' スクリプトのパス
     ''' </summary>
