@@ -93,9 +93,8 @@ Partial Public Class MainWin
 
         '***** 変数の初期化 *****
         pstrMyFilename = pobjMF.GetMyFileInfo(MyFunction.GMFI.gmfiFileName)
-        intPos = InStrRev(pstrMyFilename, "\")
+        intPos = InStrRev(Replace(pstrMyFilename, "/", "\"), "\")
         If intPos <> 0 Then pstrMyFilename = Mid$(pstrMyFilename, intPos + 1)
-        pstrMyFilename = LCase(pstrMyFilename)
 
         pstrLogHead = pstrMyFilename
         intPos = InStrRev(pstrLogHead, ".")
@@ -469,10 +468,10 @@ Partial Public Class MainWin
 
                 If LCase(strArgv(1)) = "/h" Then
                     psttSetup.AddinFlg = True
-                    ' An argument containing ":\" is taken as an absolute path. Anything else is
-                    ' joined to the program folder. For example, tool.log becomes <program
-                    ' folder>\tool.log.
-                    If InStr(1, strArgv(2), ":\") = 0 Then
+                    ' An argument containing ":\" or starting with "/" is taken as an absolute
+                    ' path. Anything else is joined to the program folder. For example, tool.log
+                    ' becomes <program folder>\tool.log.
+                    If InStr(1, strArgv(2), ":\") = 0 And Mid$(strArgv(2), 1, 1) <> "/" Then
                         pstrSetupLogFilename = pstrRunPath & "\" & strArgv(2)
                     Else
                         pstrSetupLogFilename = strArgv(2)
@@ -480,7 +479,7 @@ Partial Public Class MainWin
                     pstrORGSetupFilePath = strArgv(3)
                 Else
                     psttSetup.AddinFlg = False
-                    If InStr(1, strArgv(1), ":\") = 0 Then
+                    If InStr(1, strArgv(1), ":\") = 0 And Mid$(strArgv(1), 1, 1) <> "/" Then
                         pstrSetupLogFilename = pstrRunPath & "\" & strArgv(1)
                     Else
                         pstrSetupLogFilename = strArgv(1)
@@ -635,7 +634,9 @@ Partial Public Class MainWin
                 End If
 
                 ' SetCodeBase records the file path in the COM registration, so the assembly can
-                ' be found where it lies rather than only through the GAC.
+                ' be found where it lies rather than only through the GAC. A runtime that cannot
+                ' register throws, and Resume Next then takes the FALSE:NOT REG branch.
+                On Error Resume Next
                 If objRegServices.RegisterAssembly(asm,
                    AssemblyRegistrationFlags.SetCodeBase) = False Then
                     Files2.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
@@ -672,6 +673,7 @@ Partial Public Class MainWin
                     End
                 End If
 
+                On Error Resume Next
                 If objRegServices.UnregisterAssembly(asm) = False Then
                     Files2.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
@@ -908,7 +910,7 @@ ErrorHandle:
                     Dim strTmpArgv() As String = Nothing
                     Dim intI As Integer = 0
                     strTmpArgv = Split(strArgv(intArgc), ",")
-                    If Not UBound(strTmpArgv) Then
+                    If UBound(strTmpArgv) <> 0 Then
                         Select Case UCase(strTmpArgv(0))
                             Case "MKDIR"
                                 Dim strFileList As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
@@ -919,7 +921,7 @@ ErrorHandle:
                                     If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then Exit For
                                     My.Application.DoEvents()
                                 Next
-                            Case "OVERWIRTE"
+                            Case "OVERWRITE"
                                 For intI = 0 To 9
                                     If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then Exit For
                                     My.Application.DoEvents()
@@ -929,13 +931,14 @@ ErrorHandle:
                                 If Files2.CheckFile(strTmpArgv(1)) Then
                                     For intI = 0 To 9
                                         If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then
-                                            Dim strOrgFolder As String = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.FolderName)
-                                            Files2.Rename(strTmpArgv(1), strTmpArgv(2))
                                             Exit For
                                         End If
                                         My.Application.DoEvents()
                                     Next
                                 End If
+                                ' The logged backup beside the file is then renamed back to its name.
+                                Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
+                                Files2.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
                             ' During rollback, REGASM lines are undone by starting this installer
                             ' with /unasmreg. When pbolX64Flg is set, the _x86 executable is run
                             ' the same way.
@@ -954,7 +957,6 @@ ErrorHandle:
 
                                 If pbolX64Flg Then
                                     strAsmReg = pstrSetupPath & "\" & My.Application.Info.AssemblyName & "_x86.exe"
-                                    MsgBox("REGASM x64 wow32 strToolPath = " & strAsmReg)
                                     If Files2.CheckFile(strAsmReg) Then
                                         pobjMF.ShellEx(strAsmReg, " /unasmreg """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSNormal, True, 0)
                                         For intI = 0 To 9
@@ -1376,8 +1378,8 @@ ErrorHandle:
                                         Case "REG_DWORD"
                                             If pobjMF.RegistorySave(.RegKey, intI2) Then
                                                 ' The log keeps the value from before the change,
-                                                ' not the new one, so the uninstall can restore what
-                                                ' was there.
+                                                ' not the new one; the uninstall does not replay REG
+                                                ' lines.
                                                 strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & intRegValueNum
                                                 InfoLog(strLogInfo2)
                                                 strMsg = strMsg & "　レジストリの変更を行いました。" & vbCrLf
@@ -1898,7 +1900,7 @@ ErrorHandle:
             strTmpArgv = Nothing
 
             strTmpArgv = Split(strArgv(intArgc), ",")
-            If Not UBound(strTmpArgv) Then
+            If UBound(strTmpArgv) <> 0 Then
 
                 Select Case UCase(strTmpArgv(0))
 
@@ -2074,14 +2076,14 @@ ErrorHandle:
                         strFilename = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
 
                         ' If the copied file is still present, it is deleted (up to 10 tries) and
-                        ' Rename is then called with the two logged paths. If it is absent, only
-                        ' the Rename runs. A failed Rename is reported.
+                        ' the logged backup beside it is then renamed back to the file's name. If
+                        ' it is absent, only the Rename runs. A failed Rename is reported.
                         If Files2.CheckFile(strTmpArgv(1)) Then
                             Do
                                 If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                     bolCreated = True
-                                    Dim strOrgFolder As String = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.FolderName)
-                                    bolRestore = Files2.Rename(strTmpArgv(1), strTmpArgv(2))
+                                    Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
+                                    bolRestore = Files2.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
                                     Exit Do
                                 End If
                                 My.Application.DoEvents()
@@ -2099,8 +2101,8 @@ ErrorHandle:
                                 strCreatedFilename = strCreatedFilename & "を復元できませんでした。" & vbCrLf
                             End If
                         Else
-                            Dim strOrgFolder As String = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.FolderName)
-                            bolRestore = Files2.Rename(strTmpArgv(1), strTmpArgv(2))
+                            Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
+                            bolRestore = Files2.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
 
                             If bolRestore = False Then
                                 strCreatedFilename = strCreatedFilename & "・" & "インストール時にバックアップしたファイル「" & strTmpArgv(2) & "」"

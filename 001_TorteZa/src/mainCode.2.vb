@@ -146,6 +146,7 @@ Partial Module MainCode
                         If strMacroText <> "" Then
                             ' A trailing backslash is removed, so the result joins with "\" the
                             ' same way as the other paths.
+                            strValue = strMacroText
                             If "\" = Right$(strMacroText, 1) Then
                                 strValue = Left$(strMacroText, Len(strMacroText) - 1)
                             End If
@@ -168,6 +169,7 @@ Partial Module MainCode
                     strMacroText = pobjMF.RegistoryGet(REGKEY_TURUKAMEDIR, "")
                     strValue = ""
                     If strMacroText <> "" Then
+                        strValue = strMacroText
                         If "\" = Right$(strMacroText, 1) Then
                             strValue = Left$(strMacroText, Len(strMacroText) - 1)
                         End If

@@ -1,7 +1,8 @@
 Imports TorteZa
 
 ''' <summary>
-''' Reading the setup definition file through inicls, as MainWin's /install start does.
+''' Reading the setup definition file through inicls, as MainWin's /install start does, and the
+''' $(...) placeholders its paths use.
 ''' </summary>
 Public Class SetupIniTests
     Inherits TorteZaTestBase
@@ -20,5 +21,27 @@ Public Class SetupIniTests
         Assert.Equal("Software\Example\Sample", psttSetup.Regs(1).RegSection)
         Assert.Equal("Greeting", psttSetup.Regs(1).RegKey)
         Assert.Equal("こんにちは", psttSetup.Regs(1).RegValue)
+    End Sub
+
+    <Theory>
+    <InlineData("Ver=1", "Ver=2")>
+    <InlineData("SetupFilename=sample.exe", "SetupFilename=")>
+    <InlineData("File1=", "Other1=")>
+    <InlineData("File1=sample.exe,$(APPPATH),0,1", "File1=sample.exe,$(APPPATH)")>
+    Public Sub LoadSetupIniRejects(ByVal Line As String, ByVal Replacement As String)
+        WriteSetupIni(SampleIni.Replace(Line, Replacement))
+
+        Assert.False(MainCode.LoadSetupIni())
+    End Sub
+
+    <Theory>
+    <InlineData("/opt/TuruKame")>
+    <InlineData("/opt/TuruKame\")>
+    Public Sub ConvMacroExpandsAppPathAndMailFolder(ByVal TuruKameDir As String)
+        pstrSetupPath = "/opt/sample"
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Evdeza\TuruKame\Config").SetValue("TuruKameDir", TuruKameDir)
+
+        Assert.Equal("/opt/sample\a.dll", MainCode.ConvMacro("$(APPPATH)\a.dll"))
+        Assert.Equal("/opt/TuruKame\Macro", MainCode.ConvMacro("$(HIDEMARUMAILPATH)\Macro"))
     End Sub
 End Class

@@ -1,0 +1,56 @@
+Imports Microsoft.Win32
+Imports TorteZa
+
+''' <summary>
+''' Jobs started by a switch on TorteZa's command line (T8, T10, T11), run as their own process.
+''' </summary>
+Public Class CommandLineTests
+    Inherits TorteZaTestBase
+
+    Private Shared Sub RunTorteZa(ByVal ParamArray Args() As String)
+        Dim psi As New ProcessStartInfo("mono", """" & GetType(MainWin).Assembly.Location & """ """ & String.Join(""" """, Args) & """")
+        psi.UseShellExecute = False
+        Using p As Process = Process.Start(psi)
+            Assert.True(p.WaitForExit(60000))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AsmRegWritesItsResultLine()
+        Dim strLog As String = Path.Combine(Path.GetTempPath(), "asmreg.log")
+
+        RunTorteZa("/asmreg", GetType(MainWin).Assembly.Location)
+
+        ' This machine's runtime cannot register for COM, so the code's failure line is the result.
+        Assert.Equal("FALSE:NOT REG", File.ReadAllText(strLog))
+    End Sub
+
+    ''' <summary>
+    ''' T10 then T9: /swsave stores the password; SetSWCode, which /swcode runs, writes it back.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedPasswordRepairsTheRegistryValues()
+        Dim strDat As String = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.SystemFolder, True) & "\HEInst.pdb"
+        Try
+            RunTorteZa("/swsave", MainCode.APPTITLE_FOR_HMNETEX, "pa55word")
+            Assert.True(File.Exists(strDat))
+
+            MainCode.SetSWCode(MainCode.APPTITLE_FOR_HMNETEX)
+
+            Dim strCode As String = Registry.CurrentUser.OpenSubKey("Software\Evdeza\hmnetex\Config").GetValue("UninstallKey")
+            Assert.Equal("pa55word", pclsSYSTEM.ConvPassword2(strCode, clsSystem.PasswordCipherMode.DECODE))
+            Assert.Equal(strCode, Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\hmnetex").GetValue("UninstallKey"))
+        Finally
+            File.Delete(strDat)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StartupWritesTheShortcutAndItsLog()
+        RunTorteZa("/startup", "Sample Tool,/opt/sample\sample.exe,/s,")
+
+        Dim strLink As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "autostart", "Sample Tool.lnk")
+        Assert.Equal({"TargetPath=/opt/sample\sample.exe", "Arguments=/s", "IconLocation=", "Hotkey="}, File.ReadAllLines(strLink))
+        Assert.Equal(Path.GetDirectoryName(strLink) & "\Sample Tool.lnk", File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(MainWin).Assembly.Location), "startup.log")))
+    End Sub
+End Class

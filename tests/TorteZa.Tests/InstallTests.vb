@@ -1,0 +1,80 @@
+Imports TorteZa
+
+''' <summary>
+''' T3/T6: OkKey_Click of the install window, with the folder and options a user would set.
+''' </summary>
+Public Class InstallTests
+    Inherits TorteZaTestBase
+
+    <Fact>
+    Public Sub InstallCopiesLogsRegistersAndLinks()
+        WriteSetupIni(SampleIni.Replace("[Files]", "Startup=サンプルツール,$(APPPATH)\sample.exe,/s," & vbCrLf & "[Files]"))
+        CopyPackage()
+        Assert.True(MainCode.LoadSetupIni())
+        Dim strDir As String = Path.Combine(PackageFolder, "inst")
+
+        Dim strMsg As String = RunUntilMessage(
+            Sub()
+                ' CopyWin works with the default instance, as the program does.
+                Dim win As MainWin = Global.TorteZa.My.MyProject.Forms.MainWin
+                win.InstallFolder.Text = strDir
+                win.StartupOpt.Checked = True
+                Click(win, "OkKey_Click")
+            End Sub)
+
+        Assert.Contains("インストールは正常に完了しました", strMsg)
+        Assert.True(File.Exists(Path.Combine(strDir, "sample.exe")))
+        Dim strLog As String = File.ReadAllText(Path.Combine(strDir, "TorteZa.log"), Text.Encoding.GetEncoding(932))
+        Assert.Contains("COPYFILE," & strDir & "\readme.txt", strLog)
+        Assert.Contains("REG,HKEY_CURRENT_USER,Software\Example\Sample,Greeting,", strLog)
+        Assert.Contains("APPTITLE,サンプルツール,sample.exe", strLog)
+        Assert.Equal("こんにちは", Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Example\Sample").GetValue("Greeting"))
+        Dim key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\sample")
+        Assert.Equal(strDir & "\TorteZa.exe /u """ & strDir & "\TorteZa.log""", key.GetValue("UninstallString"))
+        Dim strLink As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "autostart", "サンプルツール.lnk")
+        Assert.Contains("Arguments=/s", File.ReadAllText(strLink))
+    End Sub
+
+    <Fact>
+    Public Sub InstallStopsWhenAPackageFileIsMissing()
+        WriteSetupIni(SampleIni.Replace("File2=readme.txt", "File2=missing.txt"))
+        CopyPackage()
+        Assert.True(MainCode.LoadSetupIni())
+
+        Dim strMsg As String = RunUntilMessage(
+            Sub()
+                Dim win As MainWin = Global.TorteZa.My.MyProject.Forms.MainWin
+                win.InstallFolder.Text = Path.Combine(PackageFolder, "inst")
+                Click(win, "OkKey_Click")
+            End Sub)
+
+        Assert.Contains("missing.txt" & vbCrLf & vbCrLf & "が見つかりません。", strMsg)
+        Assert.False(File.Exists(Path.Combine(PackageFolder, "inst", "sample.exe")))
+    End Sub
+
+    ''' <summary>
+    ''' T5/T6: CopyWin on a folder that already holds readme.txt (CopyFlg 0); the user picks
+    ''' バックアップ in OverWriteWin.
+    ''' </summary>
+    <Fact>
+    Public Sub CopyBacksUpAnExistingFileWhenAsked()
+        WriteSetupIni(SampleIni)
+        CopyPackage()
+        Assert.True(MainCode.LoadSetupIni())
+        pstrSetupPath = Path.Combine(PackageFolder, "inst")
+        Directory.CreateDirectory(pstrSetupPath)
+        File.WriteAllText(Path.Combine(pstrSetupPath, "readme.txt"), "old")
+        pstrSetupLogFilename = pstrSetupPath & "\TorteZa.log"
+        Dim dlg As OverWriteWin = Global.TorteZa.My.MyProject.Forms.OverWriteWin
+        AddHandler dlg.Shown, Sub() dlg.BackupKey.PerformClick()
+
+        Global.TorteZa.My.MyProject.Forms.CopyWin.ShowDialog()
+
+        Assert.True(pbolCopyResult)
+        Assert.Equal("old", File.ReadAllText(Path.Combine(pstrSetupPath, "readme.org")))
+        Assert.Equal("COPYFILE," & pstrSetupPath & "\sample.exe" & vbCrLf &
+                     "BACKUPFILE," & pstrSetupPath & "\readme.txt,readme.org" & vbCrLf &
+                     "COPYFILE," & pstrSetupPath & "\readme.txt" & vbCrLf,
+                     File.ReadAllText(pstrSetupLogFilename, Text.Encoding.GetEncoding(932)))
+    End Sub
+End Class
