@@ -28,7 +28,8 @@ Public Class RegistryHelper
     ' NewValue:  存入的機碼值
     Public Function SetValue(ByVal KeyName As String, ByVal NewValue As Object) As Boolean
 
-        Dim vtKey As String = ""
+        Dim objBase As RegistryKey = Nothing
+        Dim objReg As RegistryKey
 
         ' Any exception, such as access denied, makes the function return False.
         On Error GoTo ExitFunc
@@ -36,19 +37,23 @@ Public Class RegistryHelper
         If HKEY = 0 Then Return False
         If mstrSubKey = "" Then Return False
 
-        ' Any other hive leaves vtKey empty, so the registry call throws and the function returns
+        ' Any other hive leaves objBase empty, so the registry call throws and the function returns
         ' False.
         Select Case HKEY
             Case REGTOPKEY.HKEY_CURRENT_USER
-                vtKey = "HKEY_CURRENT_USER\" & mstrSubKey
+                objBase = Registry.CurrentUser
             Case REGTOPKEY.HKEY_LOCAL_MACHINE
-                vtKey = "HKEY_LOCAL_MACHINE\" & mstrSubKey
+                objBase = Registry.LocalMachine
             Case REGTOPKEY.HKEY_USERS
-                vtKey = "HKEY_USERS\" & mstrSubKey
+                objBase = Registry.Users
         End Select
 
-        ' Creates the subkey path when it does not exist yet.
-        My.Computer.Registry.SetValue(vtKey, KeyName, NewValue)
+        ' Creates the subkey path when it does not exist yet. The key is closed after use: Mono's
+        ' Registry.SetValue/GetValue leave theirs open for the life of the process, and an open key
+        ' keeps the values first read, so another program's later writes were never seen.
+        objReg = objBase.CreateSubKey(mstrSubKey)
+        objReg.SetValue(KeyName, NewValue)
+        objReg.Close()
         Return True
 
 ExitFunc:
@@ -171,7 +176,8 @@ ExitFunc:
                              ByRef Value As Object) As Boolean
 
         Dim vtRes As Object
-        Dim vtKey As String = ""
+        Dim objBase As RegistryKey = Nothing
+        Dim objReg As RegistryKey = Nothing
 
         On Error Resume Next
 
@@ -182,16 +188,18 @@ ExitFunc:
 
         Select Case HKEY
             Case REGTOPKEY.HKEY_CURRENT_USER
-                vtKey = "HKEY_CURRENT_USER\" & mstrSubKey
+                objBase = Registry.CurrentUser
             Case REGTOPKEY.HKEY_LOCAL_MACHINE
-                vtKey = "HKEY_LOCAL_MACHINE\" & mstrSubKey
+                objBase = Registry.LocalMachine
             Case REGTOPKEY.HKEY_USERS
-                vtKey = "HKEY_USERS\" & mstrSubKey
+                objBase = Registry.Users
         End Select
 
-        ' Returns Nothing both when the key is missing and when the value is missing, so both give
-        ' False.
-        vtRes = My.Computer.Registry.GetValue(vtKey, KeyName, Nothing)
+        ' Nothing both when the key is missing (the calls fail and vtRes stays Nothing) and when the
+        ' value is missing, so both give False. The key is closed after use, as in SetValue.
+        objReg = objBase.OpenSubKey(mstrSubKey, False)
+        vtRes = objReg.GetValue(KeyName, Nothing)
+        objReg.Close()
 
         If vtRes Is Nothing Then
 

@@ -198,7 +198,7 @@ Public Class EditBackupWin
         Dim strWork As String = ""
 
         FileList.Items.Clear()
-        For intCnt = 0 To strFilelist.Length
+        For intCnt = 0 To strFilelist.Length - 1
             If strFilelist(intCnt) = "" Then Exit For
             strFilename = CStr(pclsFS.GetFileInfo(strFilelist(intCnt), clsFileSystem.GFIII.Name))
             ' Only names of the form hmreminder20nn…ini are listed, so the current hmreminder.ini

@@ -24,7 +24,7 @@ Module basMainCode
 
     Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Public Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As Integer
-    Public Declare Function FindWindow Lib "user32.dll" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
+    Public Declare Function FindWindow Lib "user32.dll" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpClassName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpWindowName As String) As Integer
     Public Declare Function GetLastActivePopup Lib "user32" (ByVal hwndOwnder As Integer) As Integer
     Public Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
     Public Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As Integer, ByVal lpString As String, ByVal cch As Integer) As Integer
@@ -656,7 +656,7 @@ Module basMainCode
             strList = Nothing
             strList = pclsFS.GetFileList(pstrDataFolder, "hmreminder*.ini")
 
-            For lngB = 0 To strList.Length
+            For lngB = 0 To strList.Length - 1
                 If strList(lngB) Is Nothing Then
                     Exit For
                 ElseIf strList(lngB) = "" Then
@@ -703,7 +703,7 @@ Module basMainCode
         strList = pclsFS.GetFileList(pstrDataFolder, "hmreminder*.ini")
         '古すぎる（とりあえず日）ファイルは削除する
         strB = pclsMF.Format2(DateAdd(DateInterval.Day, -30, Now), "yyyyMMddHHmmss")
-        For lngB = 0 To strList.Length
+        For lngB = 0 To strList.Length - 1
             If strList(lngB) Is Nothing Then
                 Exit For
             ElseIf strList(lngB) = "" Then
@@ -813,7 +813,7 @@ Module basMainCode
             lngCount = lngCount + 1
         Loop
 
-        ' Outside dialogs, data files named 20*.txt, 20*.tmp or 20*.hed whose base name has no
+        ' Outside dialogs, data files named 20*.TXT, 20*.tmp or 20*.hed whose base name has no
         ' [List] key are deleted together with their companions of the other extensions. Each
         ' extension is listed on its own, so a reminder with only one leftover file is still
         ' found. Each list holds at most ALLREMCOUNT - 1 names.
@@ -821,7 +821,7 @@ Module basMainCode
             Dim strListTemp(ALLREMCOUNT) As String
             Dim lngBuf As Integer
             lngFirst = 0
-            For Each stritem As String In My.Computer.FileSystem.GetFiles(pstrDataFolder, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "20*.txt")
+            For Each stritem As String In My.Computer.FileSystem.GetFiles(pstrDataFolder, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "20*.TXT")
                 strListTemp(lngFirst) = CStr(pclsFS.GetFileInfo(stritem, GFIII.Name))
                 lngBuf = InStrRev(strListTemp(lngFirst), ".txt", -1, CompareMethod.Text)
                 strListTemp(lngFirst) = Mid(strListTemp(lngFirst), 1, lngBuf - 1)
@@ -1069,10 +1069,11 @@ TRYNEXT:
         lngChk = GetRemList(strListC)
         lngC = 0
         Do
-            ' An empty list slot ends the scan and leaves an empty RemID in psttRemInfo as the end
-            ' marker.
+            ' An empty list slot ends the scan and leaves an empty RemID and NextRunDate in
+            ' psttRemInfo as the end marker, as SetRemData does.
             If strListC(lngC) = "" Then
                 psttRemInfo(lngC).RemID = ""
+                psttRemInfo(lngC).NextRunDate = ""
                 Exit Do
             End If
             strBuf = Nothing
@@ -1136,6 +1137,8 @@ TRYNEXT:
                 strBuf2 = ""
                 pclsREG.GetINIValue("AttachFileList", .RemID, "", strBuf2, pstrRemFilename)
                 .AttachFile = strBuf2
+                .PreRunDay = GetRemRunDate(.RemID)
+                .RemState = CheckRemState(.RemID)
 
                 strTitle = .Subject
                 strID = .RemID
@@ -1492,8 +1495,8 @@ ERR_TRAP:
                 '毎週
                 dateTemp2 = BaseDate
                 ' Weekly reminders on weekday 1 or 7 (Sunday or Saturday, counting from Sunday)
-                ' turn the holiday check off. CheckHoliday is always True for those days, so the
-                ' search below would never find a date.
+                ' turn the holiday check off. CheckHoliday is always True for those days, so every
+                ' turn would move off its day.
                 If SubOption3 = 1 Then
                     Select Case SubOption
                         Case 1, 7
@@ -1503,9 +1506,8 @@ ERR_TRAP:
                 ' Walks forward one day per pass from BaseDate until a date on weekday SubOption
                 ' passes the rule in SubOption2. The rules are: 0 every week, 1 to 4 the nth such
                 ' weekday of its month by GetMWeekIndex, 5 the last one in the month. When the
-                ' check finds a holiday, Exit Select leaves only the Select and the walk goes on
-                ' to the next matching week. A holiday turn is therefore skipped, not moved to
-                ' another day.
+                ' check is on, a turn that falls on a holiday moves to the next weekday (DateType2
+                ' 1: 次の平日に繰り下げる) after the walk.
                 Do
                     If SubOption = Weekday(dateTemp2, FirstDayOfWeek.Sunday) Then
                         Select Case SubOption2
@@ -1513,7 +1515,6 @@ ERR_TRAP:
                                 If 0 < DateDiff(DateInterval.Minute, dateNow, dateTemp2) Then
                                     If SubOption3 = 1 Then
                                         '休日スキップオプション チェックする
-                                        If CheckHoliday(dateTemp2) Then Exit Select
                                         '1 = スキップ
                                         dateTemp3 = dateTemp2
                                     Else
@@ -1526,7 +1527,6 @@ ERR_TRAP:
                                     If 1 = pclsMF.GetMWeekIndex(dateTemp2) Then
                                         If SubOption3 = 1 Then
                                             '休日スキップオプション チェックする
-                                            If CheckHoliday(dateTemp2) Then Exit Select
                                             '1 = スキップ
                                             dateTemp3 = dateTemp2
                                         Else
@@ -1540,7 +1540,6 @@ ERR_TRAP:
                                     If 2 = pclsMF.GetMWeekIndex(dateTemp2) Then
                                         If SubOption3 = 1 Then
                                             '休日スキップオプション チェックする
-                                            If CheckHoliday(dateTemp2) Then Exit Select
                                             '1 = スキップ
                                             dateTemp3 = dateTemp2
                                         Else
@@ -1554,7 +1553,6 @@ ERR_TRAP:
                                     If 3 = pclsMF.GetMWeekIndex(dateTemp2) Then
                                         If SubOption3 = 1 Then
                                             '休日スキップオプション チェックする
-                                            If CheckHoliday(dateTemp2) Then Exit Select
                                             '1 = スキップ
                                             dateTemp3 = dateTemp2
                                         Else
@@ -1568,7 +1566,6 @@ ERR_TRAP:
                                     If 4 = pclsMF.GetMWeekIndex(dateTemp2) Then
                                         If SubOption3 = 1 Then
                                             '休日スキップオプション チェックする
-                                            If CheckHoliday(dateTemp2) Then Exit Select
                                             '1 = スキップ
                                             dateTemp3 = dateTemp2
                                         Else
@@ -1589,7 +1586,6 @@ ERR_TRAP:
                                             '年末の場合
                                             If SubOption3 = 1 Then
                                                 '休日スキップオプション チェックする
-                                                If CheckHoliday(dateTemp2) Then Exit Select
                                                 '1 = スキップ
                                                 dateTemp3 = dateTemp2
                                             Else
@@ -1603,7 +1599,6 @@ ERR_TRAP:
                                         If dateTemp2.Month + 1 = dateTemp.Month Then
                                             If SubOption3 = 1 Then
                                                 '休日スキップオプション チェックする
-                                                If CheckHoliday(dateTemp2) Then Exit Select
                                                 '1 = スキップ
                                                 dateTemp3 = dateTemp2
                                             Else
@@ -1620,6 +1615,9 @@ ERR_TRAP:
                     End If
                     dateTemp2 = DateAdd(DateInterval.Day, 1, dateTemp2)
                 Loop
+                Do While SubOption3 = 1 AndAlso CheckHoliday(dateTemp3)
+                    dateTemp3 = DateAdd(DateInterval.Day, 1, dateTemp3)
+                Loop
 
                 MakeNextRunDate = dateTemp3
 
@@ -1635,13 +1633,14 @@ ERR_TRAP:
                 If SubOption2 <= 0 Then
                     SubOption2 = 1
                 End If
-                ' SubOption 1 targets a month end. Each pass moves dateTemp by SubOption2 days and
-                ' keeps the date before the move in dateTemp2. With a step of 1, when dateTemp
-                ' reaches a 1st, dateTemp2 is the last day of the month before.
+                ' SubOption 1 targets a month end. dateTemp starts on the 1st of the month after
+                ' the base and each pass moves it by SubOption2 months, so dateTemp2, the day
+                ' before it, is the last day of the base month, then of every SubOption2-th month.
                 If SubOption = 1 Then
+                    dateTemp = DateAdd(DateInterval.Month, 1, DateAdd(DateInterval.Day, 1 - dateTemp.Day, dateTemp))
                     Do
-                        dateTemp2 = dateTemp
-                        dateTemp = DateAdd(DateInterval.Day, SubOption2, dateTemp)
+                        dateTemp2 = DateAdd(DateInterval.Day, -1, dateTemp)
+                        dateTemp = DateAdd(DateInterval.Month, SubOption2, dateTemp)
                         If 1 = dateTemp.Day Then
                             If 0 < DateDiff(DateInterval.Minute, dateNow, dateTemp2) Then
                                 If SubOption3 = 1 Then
@@ -1996,7 +1995,6 @@ JUMP:
         pstrListBuf = ""
         Exit Sub
 ERR_TRAP:
-        pstrListBuf = pstrListBuf & strBuf & " " & Message & vbNewLine
         Exit Sub
     End Sub
 

@@ -208,7 +208,8 @@ err_handler:
                     Case clsFileSystem.FILEDELETEMODE.DeletePermanently
                         My.Computer.FileSystem.DeleteFile(Filename, UIOption.OnlyErrorDialogs, RecycleOption.DeletePermanently)
                     Case clsFileSystem.FILEDELETEMODE.SendToRecycleBin
-                        My.Computer.FileSystem.DeleteFile(Filename, UIOption.OnlyErrorDialogs, RecycleOption.SendToRecycleBin)
+                        ' Called on FileIO.FileSystem itself: Mono's My.Computer proxy passes this call to DeleteDirectory.
+                        FileIO.FileSystem.DeleteFile(Filename, UIOption.OnlyErrorDialogs, RecycleOption.SendToRecycleBin)
                     Case clsFileSystem.FILEDELETEMODE.NoMessage
                         ' The read-only attribute is cleared first so that Kill can remove a
                         ' read-only file.

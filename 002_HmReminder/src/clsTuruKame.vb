@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class clsTuruKame
 
-    Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, ByVal lpsz2 As String) As Integer
+    Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz1 As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
     Private Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Integer) As Integer
     Private Declare Function GetWindow Lib "user32.dll" (ByVal hwnd As Integer, ByVal uCmd As Integer) As Integer
     Private Declare Function GetDesktopWindow Lib "user32" () As Integer
@@ -27,10 +27,10 @@ Public Class clsTuruKame
             ' exists the field stays empty, so the next read checks the disk again.
             If mstrExecFilename = "" Then
                 If CheckFile(AppPath() & "\TuruKame.exe") = True Then
-                    mstrExecFilename = "turukame.exe"
+                    mstrExecFilename = "TuruKame.exe"
                 Else
                     If CheckFile(AppPath() & "\ProMail.exe") = True Then
-                        mstrExecFilename = "promail.exe"
+                        mstrExecFilename = "ProMail.exe"
                     End If
                 End If
             End If
@@ -105,10 +105,12 @@ Public Class clsTuruKame
 
         AppPath = ""
 
-        strKey = "HKEY_CURRENT_USER\Software\Evdeza\TuruKame\Config"
-        ' The "" default covers a missing value. Nothing from a missing key also compares equal to
-        ' "" in VB, so both cases return "".
-        AppPath = CType(My.Computer.Registry.GetValue(strKey, "TuruKameDir", ""), String)
+        ' Read through pclsREG, which closes the key again (see RegistryHelper.SetValue). The ""
+        ' default covers a missing value or key, so both cases return "".
+        pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
+        pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+        pclsREG.GetValue("TuruKameDir", "", strKey)
+        AppPath = strKey
         If AppPath = "" Then
 
             Return ""

@@ -313,7 +313,9 @@ Public Class frmAddBookWin
             Case "frmRemWin"
                 ' リマインダーウィンドウ
                 For Each item In indexes
-                    frmRemWin.AddressList.Text = item.Text & " <" & item.SubItems(1).Text & ">"
+                    ' A second pick is added after the first, separated by ", ".
+                    If frmRemWin.AddressList.Text <> "" Then frmRemWin.AddressList.Text &= ", "
+                    frmRemWin.AddressList.Text &= item.Text & " <" & item.SubItems(1).Text & ">"
                     Me.Close()
                 Next item
         End Select

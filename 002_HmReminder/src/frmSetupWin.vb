@@ -936,8 +936,8 @@ Public Class frmSetupWin
                 If intS = 0 Then Exit For
                 strWk1 = ""
                 ' The key before "=" becomes the body file name. For example, an entry "2001=..."
-                ' maps to "2001.txt".
-                strWk1 = Mid(strList(intA), 1, intS - 1) & ".txt"
+                ' maps to "2001.TXT".
+                strWk1 = Mid(strList(intA), 1, intS - 1) & ".TXT"
                 If pclsFS.CheckFile(pstrDataFolder & "\" & strWk1) Then
                     intWk1 = 0
                     Do
@@ -1014,6 +1014,8 @@ Public Class frmSetupWin
         pstrRemFilename = pstrDataFolder & "\hmreminder.ini"
         pstrLogFilename = pstrDataFolder & "\hmreminder.log"
         pstrHistoryFilename = pstrDataFolder & "\hmreminder.dat"
+        pstrErrorFilename = pstrDataFolder & "\hmreminder.err"
+        pclsMF.ErrorFileName = pstrErrorFilename
         '各ファイルの状況を反映
         Call MainWin.UpdateFSWatcherDataFolder()
 

@@ -13,6 +13,8 @@ exe=$here/bin/Debug/net48/TuruKame.exe
 mkdir -p "$base/Program" "$base/Home/acc1/受信"
 cp "$exe" "$base/Program/TuruKame.exe"
 printf 'Name=acc1\r\nMailAddress=acc1@example.com\r\n' > "$base/Home/acc1/account.bin"
+# The client's address book in HomeDir: "name,address" lines, Shift-JIS, CRLF.
+printf '山田 太郎,yamada@example.com\r\n佐藤 花子,sato@example.com\r\n経理部,keiri@example.com\r\n' | iconv -f UTF-8 -t SHIFT_JIS > "$base/Home/AdrBook.txt"
 config=$HOME/.mono/registry/CurrentUser/software/evdeza/turukame/config
 mkdir -p "$config"
 cat > "$config/values.xml" <<XML

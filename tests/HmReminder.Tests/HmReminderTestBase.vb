@@ -26,7 +26,7 @@ Public MustInherit Class HmReminderTestBase
     Protected ReadOnly DataFolder As String
 
     Protected Sub New()
-        Dim strConfig As String = "HKEY_CURRENT_USER\Software\Evdeza\TuruKame\Config"
+        Dim strConfig As String = "Software\Evdeza\TuruKame\Config"
 
         BaseFolder = Path.Combine(Path.GetTempPath(), "hmr" & Guid.NewGuid().ToString("N"))
         DataFolder = Path.Combine(BaseFolder, "data")
@@ -35,9 +35,13 @@ Public MustInherit Class HmReminderTestBase
         Directory.CreateDirectory(DataFolder)
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TuruKame.exe"), Path.Combine(BaseFolder, "Program", "TuruKame.exe"))
         File.WriteAllText(Path.Combine(BaseFolder, "Home", "acc1", "account.bin"), "Name=acc1" & vbCrLf)
-        My.Computer.Registry.SetValue(strConfig, "TuruKameDir", Path.Combine(BaseFolder, "Program"))
-        My.Computer.Registry.SetValue(strConfig, "HomeDir", Path.Combine(BaseFolder, "Home"))
-        My.Computer.Registry.SetValue(strConfig, "DefaultUser", "acc1")
+        ' The key is closed after use so the mail client stand-in reads these values and its
+        ' LastError is read back fresh (Mono keeps an open key's values as first read).
+        Using objKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(strConfig)
+            objKey.SetValue("TuruKameDir", Path.Combine(BaseFolder, "Program"))
+            objKey.SetValue("HomeDir", Path.Combine(BaseFolder, "Home"))
+            objKey.SetValue("DefaultUser", "acc1")
+        End Using
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Evdeza\HmReminder\Conf", "DataFolder", DataFolder)
     End Sub
 
