@@ -87,11 +87,11 @@ Public Class EndInfoWin
             RemList.Columns.Clear()
             ' If no width is stored, the column falls back to 100.
             pclsREG.GetINIValue("RemList2", "Col1", 100, wstrBuf, pstrRemFilename)
-            RemList.Columns.Add("件名", wstrBuf, HorizontalAlignment.Left)
+            RemList.Columns.Add("件名", CInt(wstrBuf), HorizontalAlignment.Left)
             pclsREG.GetINIValue("RemList2", "Col2", 100, wstrBuf, pstrRemFilename)
-            RemList.Columns.Add("実行タイプ", wstrBuf, HorizontalAlignment.Left)
+            RemList.Columns.Add("実行タイプ", CInt(wstrBuf), HorizontalAlignment.Left)
             pclsREG.GetINIValue("RemList2", "Col3", 100, wstrBuf, pstrRemFilename)
-            RemList.Columns.Add("実行予定日時", wstrBuf, HorizontalAlignment.Left)
+            RemList.Columns.Add("実行予定日時", CInt(wstrBuf), HorizontalAlignment.Left)
             ' 終了しないボタン
             CancelKey.Width = .BUTTONWIDTH
             CancelKey.Height = .BUTTONHEIGHT

@@ -184,6 +184,8 @@ Public Class clsVersion
 
         Dim prType As System.Diagnostics.Process = New System.Diagnostics.Process()
         Dim ps As System.Diagnostics.ProcessStartInfo = prType.StartInfo
+        ' A failed start (no program for the URL) gives 0, as the summary says.
+        On Error GoTo ERR_SHELL
 
         ps.FileName = Filename
         ps.Arguments = CLine
@@ -210,7 +212,9 @@ Public Class clsVersion
         End If
 
         ShellEx = prType.Id
-
+        Exit Function
+ERR_SHELL:
+        Return 0
     End Function
 
     ''' <summary>

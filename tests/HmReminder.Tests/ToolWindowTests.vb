@@ -13,13 +13,14 @@ Public Class ToolWindowTests
 
     ''' <summary>
     ''' Once a visible window of type T holds a button with the text Caption, Act runs on that window
-    ''' and the button is clicked (Caption "" only runs Act).
+    ''' and the button is clicked (Caption "" only runs Act); T Form stands for a message box.
     ''' </summary>
     Private Sub WhenOpen(Of T As Form)(ByVal Caption As String, ByVal Act As Action(Of T))
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms
                                      If Not f.Visible OrElse Not TypeOf f Is T Then Continue For
+                                     If GetType(T) Is GetType(Form) AndAlso f.GetType.Assembly Is GetType(MainWin).Assembly Then Continue For
                                      Dim btn As Button = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = Caption)
                                      If btn Is Nothing AndAlso Caption <> "" Then Continue For
                                      tmr.Stop()
@@ -170,6 +171,7 @@ Public Class ToolWindowTests
         StartWith(TwoReminders.Replace("2099/01/15 10:30:00", Format(Now.AddMinutes(5), "yyyy/MM/dd HH:mm:ss")))
 
         MyProject.Forms.EndInfoWin.Show()
+        Assert.Equal("件名", MyProject.Forms.EndInfoWin.RemList.Columns(0).Text)
 
         Assert.Equal({"月次請求"}, MyProject.Forms.EndInfoWin.RemList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
         MyProject.Forms.EndInfoWin.CloseKey.PerformClick()
@@ -186,6 +188,7 @@ Public Class ToolWindowTests
 
             WhenOpen(Of Form)("OK", Sub(f) Return)
             .VCKey.PerformClick()
+            Assert.False(.Visible)
         End With
     End Sub
 
