@@ -6,7 +6,7 @@ cd "$(dirname "$0")"
 
 packages="mono-runtime libmono-system-windows-forms4.0-cil libmono-i18n-cjk4.0-cil libmono-system-web4.0-cil
   libmono-system-security4.0-cil libmono-system-runtime-serialization4.0-cil libmono-system-xml-linq4.0-cil
-  xvfb xauth fonts-ipafont-gothic imagemagick gcc"
+  xvfb xauth fonts-ipafont-gothic imagemagick trayer gcc"
 missing=$(for p in $packages; do dpkg -s "$p" >/dev/null 2>&1 || echo "$p"; done)
 if [ -n "$missing" ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $missing >/dev/null || exit 1
