@@ -77,4 +77,9 @@ Public Class InstallTests
                      "COPYFILE," & pstrSetupPath & "\readme.txt" & vbCrLf,
                      File.ReadAllText(pstrSetupLogFilename, Text.Encoding.GetEncoding(932)))
     End Sub
+
+    <Fact>
+    Public Sub CheckRunAppGoesOnWhenTheProductIsNotRunning()
+        Assert.True(MainCode.CheckRunApp(0, MainCode.APPTITLE_FOR_HMREMINDER, "HmReminder.exe"))
+    End Sub
 End Class
