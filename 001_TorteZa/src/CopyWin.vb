@@ -376,7 +376,8 @@ Public Class CopyWin
                     MainWin.InfoLabel.Text = "インストールファイル情報を設定しています(" & i & ") - " & ss
                     ' If LoadFile throws, the error is resumed and asm stays Nothing, so the check
                     ' below also catches files that cannot be loaded.
-                    Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile(ss)
+                    Dim asm As System.Reflection.Assembly = Nothing
+                    asm = System.Reflection.Assembly.LoadFile(ss)
                     'アセンブリをロードできない場合の処理
                     If asm Is Nothing Then
                         MsgBox("アセンブリがロードできません。対象ファイル = " & ss, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, MainWin.Text)

@@ -627,6 +627,7 @@ Partial Public Class MainWin
                     End
                 End If
 
+                On Error Resume Next
                 asm = System.Reflection.Assembly.LoadFile(strAsmReg)
                 If asm Is Nothing Then
                     Files2.TextFileWrite(strLogFilename, "FALSE:NOT ASMLOAD", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
@@ -636,7 +637,6 @@ Partial Public Class MainWin
                 ' SetCodeBase records the file path in the COM registration, so the assembly can
                 ' be found where it lies rather than only through the GAC. A runtime that cannot
                 ' register throws, and Resume Next then takes the FALSE:NOT REG branch.
-                On Error Resume Next
                 If objRegServices.RegisterAssembly(asm,
                    AssemblyRegistrationFlags.SetCodeBase) = False Then
                     Files2.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
@@ -667,13 +667,13 @@ Partial Public Class MainWin
                     End
                 End If
 
+                On Error Resume Next
                 asm = System.Reflection.Assembly.LoadFile(strAsmReg)
                 If asm Is Nothing Then
                     Files2.TextFileWrite(strLogFilename, "FALSE:NOT ASMLOAD", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
-                On Error Resume Next
                 If objRegServices.UnregisterAssembly(asm) = False Then
                     Files2.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End

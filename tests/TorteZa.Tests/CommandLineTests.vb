@@ -15,14 +15,32 @@ Public Class CommandLineTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' T8: /asmreg registers the COM classes of an assembly (here TorteZa.exe's own) in HKCR,
+    ''' /unasmreg removes them; a file that is no assembly gets the code's own failure line.
+    ''' </summary>
     <Fact>
-    Public Sub AsmRegWritesItsResultLine()
+    Public Sub AsmRegRegistersAndUnregistersTheComClasses()
         Dim strLog As String = Path.Combine(Path.GetTempPath(), "asmreg.log")
+        Dim strExe As String = GetType(MainWin).Assembly.Location
 
-        RunTorteZa("/asmreg", GetType(MainWin).Assembly.Location)
+        RunTorteZa("/asmreg", strExe)
 
-        ' This machine's runtime cannot register for COM, so the code's failure line is the result.
-        Assert.Equal("FALSE:NOT REG", File.ReadAllText(strLog))
+        Assert.Equal("TRUE:", File.ReadAllText(strLog))
+        Dim strClsid As String = Registry.ClassesRoot.OpenSubKey("TorteZa.MainWin\CLSID").GetValue("")
+        Dim key As RegistryKey = Registry.ClassesRoot.OpenSubKey("CLSID\" & strClsid & "\InprocServer32")
+        Assert.Equal("TorteZa.MainWin", key.GetValue("Class"))
+        Assert.Equal(New Uri(strExe).AbsoluteUri, key.GetValue("CodeBase"))
+
+        RunTorteZa("/unasmreg", strExe)
+
+        Assert.Equal("TRUE:", File.ReadAllText(strLog))
+        Assert.Null(Registry.ClassesRoot.OpenSubKey("CLSID\" & strClsid))
+        Assert.Null(Registry.ClassesRoot.OpenSubKey("TorteZa.MainWin"))
+
+        RunTorteZa("/asmreg", Path.Combine(Path.GetDirectoryName(strExe), "readme.txt"))
+
+        Assert.Equal("FALSE:NOT ASMLOAD", File.ReadAllText(strLog))
     End Sub
 
     ''' <summary>

@@ -41,15 +41,53 @@ Public Class InstallTests
         CopyPackage()
         Assert.True(MainCode.LoadSetupIni())
 
-        Dim strMsg As String = RunUntilMessage(
-            Sub()
-                Dim win As MainWin = Global.TorteZa.My.MyProject.Forms.MainWin
-                win.InstallFolder.Text = Path.Combine(PackageFolder, "inst")
-                Click(win, "OkKey_Click")
-            End Sub)
+        Dim strMsg As String = RunInstall(Path.Combine(PackageFolder, "inst"))
 
         Assert.Contains("missing.txt" & vbCrLf & vbCrLf & "が見つかりません。", strMsg)
         Assert.False(File.Exists(Path.Combine(PackageFolder, "inst", "sample.exe")))
+    End Sub
+
+    ''' <summary>
+    ''' RegFlg 1: the install registers the COM classes of WScriptStub.dll and logs REGASM; the
+    ''' uninstall removes them again through /unasmreg of the TorteZa.exe it put into the folder.
+    ''' </summary>
+    <Fact>
+    Public Sub ComRegistrationOfTheInstallIsUndoneByTheUninstall()
+        WriteSetupIni(SampleIni.Replace("File2=readme.txt,$(APPPATH),0,0", "File2=WScriptStub.dll,$(APPPATH),1,1"))
+        CopyPackage()
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(MainWin).Assembly.Location), "WScriptStub.dll"), Path.Combine(PackageFolder, "WScriptStub.dll"))
+        Assert.True(MainCode.LoadSetupIni())
+        Dim strDir As String = Path.Combine(PackageFolder, "inst")
+
+        Dim strMsg As String = RunInstall(strDir)
+
+        Assert.Contains("インストールは正常に完了しました", strMsg)
+        Assert.Contains("REGASM," & strDir & "\WScriptStub.dll", File.ReadAllText(Path.Combine(strDir, "TorteZa.log"), Text.Encoding.GetEncoding(932)))
+        Assert.NotNull(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("WScript.Shell\CLSID"))
+
+        psttSetup.InstallPath = strDir
+        strMsg = RunUntilMessage(Sub() Click(New MainWin(), "OkKey2_Click"))
+
+        Assert.Contains("アンインストール処理は正常に完了しました", strMsg)
+        Assert.Null(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("WScript.Shell"))
+    End Sub
+
+    ''' <summary>
+    ''' RegFlg 1 on a file that is no assembly, after one that is (the test library): the install
+    ''' stops at that file with the code's own message.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallStopsAtARegFlgFileThatIsNoAssembly()
+        Dim strLibrary As String = GetType(InstallTests).Assembly.Location
+        WriteSetupIni(SampleIni.Replace("File2=readme.txt,$(APPPATH),0,0", "File2=" & Path.GetFileName(strLibrary) & ",$(APPPATH),1,1" & vbCrLf & "File3=readme.txt,$(APPPATH),1,1"))
+        CopyPackage()
+        File.Copy(strLibrary, Path.Combine(PackageFolder, Path.GetFileName(strLibrary)))
+        Assert.True(MainCode.LoadSetupIni())
+        Dim strDir As String = Path.Combine(PackageFolder, "inst")
+
+        Dim strMsg As String = RunInstall(strDir)
+
+        Assert.Equal("アセンブリがロードできません。対象ファイル = " & strDir & "\readme.txt", strMsg)
     End Sub
 
     ''' <summary>
@@ -82,4 +120,18 @@ Public Class InstallTests
     Public Sub CheckRunAppGoesOnWhenTheProductIsNotRunning()
         Assert.True(MainCode.CheckRunApp(0, MainCode.APPTITLE_FOR_HMREMINDER, "HmReminder.exe"))
     End Sub
+
+    ''' <summary>
+    ''' Clicks インストール開始 of the install window on the folder given, and returns the message
+    ''' the install ends with.
+    ''' </summary>
+    Private Shared Function RunInstall(ByVal Folder As String) As String
+        Return RunUntilMessage(
+            Sub()
+                ' CopyWin works with the default instance, as the program does.
+                Dim win As MainWin = Global.TorteZa.My.MyProject.Forms.MainWin
+                win.InstallFolder.Text = Folder
+                Click(win, "OkKey_Click")
+            End Sub)
+    End Function
 End Class

@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports Microsoft.Win32
 Imports TorteZa
 
@@ -61,4 +62,55 @@ Public Class UninstallTests
         Assert.Equal({"readme.txt"}, Directory.GetFiles(mstrDir).Select(AddressOf Path.GetFileName))
         Assert.Equal("readme.org", File.ReadAllText(Path.Combine(mstrDir, "readme.txt")))
     End Sub
+
+    ''' <summary>
+    ''' T7 of 秀丸リマインダ as a user runs it: the UninstallString starts the TorteZa.exe in the
+    ''' install folder, which has no config or Win32 stand-in beside it, and the uninstall button
+    ''' of the window it opens is clicked, on an X display of the test's own.
+    ''' </summary>
+    <Fact>
+    Public Sub HmReminderUninstallsFromTheCopyInItsFolder()
+        File.Copy(GetType(MainWin).Assembly.Location, Path.Combine(mstrDir, "TorteZa.exe"), True)
+        File.WriteAllText(Path.Combine(mstrDir, "HmReminder.exe"), "")
+        WriteLog("MKDIR," & mstrDir, "COPYFILE," & mstrDir & "\HmReminder.exe", "COPYFILE," & mstrDir & "\sample.exe", "COPYFILE," & mstrDir & "\readme.txt",
+                 "COPYFILE," & mstrDir & "\readme.org", "APPTITLE," & MainCode.APPTITLE_FOR_HMREMINDER & ",HmReminder.exe")
+
+        Dim psiXvfb As New ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1024x768x24") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using xvfb As Process = Process.Start(psiXvfb)
+            Dim strDisplay As String = ":" & xvfb.StandardOutput.ReadLine()
+            Try
+                Dim psiUninstall As New ProcessStartInfo("mono", """" & mstrDir & "\TorteZa.exe"" /u """ & pstrSetupLogFilename & """") With {.UseShellExecute = False}
+                psiUninstall.EnvironmentVariables("DISPLAY") = strDisplay
+                Process.Start(psiUninstall).WaitForExit()
+                Dim intStart As Integer = Environment.TickCount
+                Dim mtcButton As Match
+                Do
+                    Assert.True(Environment.TickCount - intStart < 60000, "no uninstall window")
+                    Threading.Thread.Sleep(500)
+                    ' The button "アンインストールの実行(&U)": its size, then its place on the screen.
+                    mtcButton = Regex.Match(RunOnDisplay(strDisplay, "xwininfo", "-root -tree"), "\(&U\)"": \(\)\s+(\d+)x(\d+)\S+\s+\+(\d+)\+(\d+)")
+                Loop Until mtcButton.Success
+                Threading.Thread.Sleep(1000)
+                RunOnDisplay(strDisplay, "xdotool", String.Format("mousemove {0} {1} click 1", CInt(mtcButton.Groups(3).Value) + CInt(mtcButton.Groups(1).Value) \ 2,
+                                                                   CInt(mtcButton.Groups(4).Value) + CInt(mtcButton.Groups(2).Value) \ 2))
+                Do While Directory.Exists(mstrDir) AndAlso Environment.TickCount - intStart < 60000
+                    Threading.Thread.Sleep(200)
+                Loop
+            Finally
+                xvfb.Kill()
+            End Try
+        End Using
+
+        Assert.False(Directory.Exists(mstrDir))
+    End Sub
+
+    Private Shared Function RunOnDisplay(ByVal Display As String, ByVal Program As String, ByVal Args As String) As String
+        Dim psi As New ProcessStartInfo(Program, Args) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        psi.EnvironmentVariables("DISPLAY") = Display
+        Using p As Process = Process.Start(psi)
+            Dim strOut As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return strOut
+        End Using
+    End Function
 End Class
