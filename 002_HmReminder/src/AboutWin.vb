@@ -78,6 +78,7 @@ Friend Class AboutWin
         ' The button caption is the URL that gets opened, so changing the caption changes the
         ' target.
         Dim wszHpUrl As String = SupportSiteKey.Text
+        On Error Resume Next
         pclsMF.ShellEx(wszHpUrl, "", MyFunction.SHEX.shexWSNormal, False, 0)
         Me.Close()
     End Sub
@@ -85,6 +86,7 @@ Friend Class AboutWin
     Private Sub SupportFormKey_Click(sender As Object, e As EventArgs) Handles SupportFormKey.Click
 
         Dim wszHpUrl As String = SupportFormKey.Text
+        On Error Resume Next
         pclsMF.ShellEx(wszHpUrl, "", MyFunction.SHEX.shexWSNormal, False, 0)
         Me.Close()
     End Sub

@@ -173,6 +173,7 @@ Public Class MainWin
     End Sub
 
     Private Sub MenuNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuNew.Click
+        If frmRemWin.Visible Then frmRemWin.BringToFront() : Exit Sub
         pintRemWinShowMode = 0
         pstrRemID = ""
         psttTempRemInfo = Nothing
@@ -188,15 +189,18 @@ Public Class MainWin
     End Sub
 
     Private Sub MenuSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSetup.Click
+        If frmSetupWin.Visible Then frmSetupWin.BringToFront() : Exit Sub
         frmSetupWin.ShowDialog()
         SaveEnvInfo()
     End Sub
 
     Private Sub MenuBackup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuBackup.Click
+        If EditBackupWin.Visible Then EditBackupWin.BringToFront() : Exit Sub
         EditBackupWin.ShowDialog()
     End Sub
 
     Private Sub MenuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuAbout.Click
+        If AboutWin.Visible Then AboutWin.BringToFront() : Exit Sub
         AboutWin.ShowDialog()
     End Sub
 

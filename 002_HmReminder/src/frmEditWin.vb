@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The built-in body editor: it loads mstrEditFilename (UTF-8 when mbolUnicodeFlg, otherwise
-''' Shift-JIS) into EditArea and writes it back on OK.
+''' in the encoding the file is in) into EditArea and writes it back on OK in that encoding.
 ''' </summary>
 Public Class frmEditWin
 
@@ -33,15 +33,18 @@ Public Class frmEditWin
         If mbolUnicodeFlg Then
             Return clsFileSystem.FILEENCODETYPE.UTF8
         Else
-            Return clsFileSystem.FILEENCODETYPE.SHIFTJIS
+            Return If(pclsFS.CheckFileCode(mstrEditFilename), System.Text.Encoding.GetEncoding(932)).CodePage
         End If
     End Function
 
     ''' <summary>
-    ''' Writes EditArea over the body file.
+    ''' Writes EditArea over the body file when its text differs from the file's, so that an
+    ''' unchanged file keeps its bytes (a UTF-8 file without a BOM would gain one).
     ''' </summary>
     Public Sub SaveBodyFile()
-        pclsFS.TextFileWrite(mstrEditFilename, EditArea.Text, False, GetEncodeType())
+        If EditArea.Text <> pclsFS.TextFileReadAll(mstrEditFilename, GetEncodeType()) Then
+            pclsFS.TextFileWrite(mstrEditFilename, EditArea.Text, False, GetEncodeType())
+        End If
     End Sub
 
     Private Sub OkKey_Click(sender As Object, e As EventArgs) Handles OkKey.Click

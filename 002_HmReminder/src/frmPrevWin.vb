@@ -117,7 +117,8 @@ Public Class frmPrevWin
             If tmpEnc Is Nothing Then tmpEnc = System.Text.Encoding.GetEncoding(932)
             tmpText = My.Computer.FileSystem.ReadAllText(mstrEditFilename, tmpEnc)
             PrevArea.Text = ""
-            PrevArea.Text = tmpText
+            ' Mono's word-wrapping TextBox can wrap between CR and LF and then fails on a click there.
+            PrevArea.Text = tmpText.Replace(vbCrLf, Environment.NewLine)
             PrevArea.SelectionStart = 0
             PrevArea.SelectedText = ""
         End If

@@ -234,8 +234,8 @@ Public Class frmRemListWin
         With psttRemInfo(intIndex)
             psttTempRemInfo.RemID = .RemID
             psttTempRemInfo.Account = .Account
-            psttTempRemInfo.ToAddress = .ToAddress
-            psttTempRemInfo.Subject = .Subject
+            psttTempRemInfo.ToAddress = If(.ToAddress = "", GetUniHeader(.RemID, HEADERID.Address), .ToAddress)
+            psttTempRemInfo.Subject = If(.Subject = "", GetUniHeader(.RemID, HEADERID.Subject), .Subject)
             psttTempRemInfo.RunType = .RunType
             psttTempRemInfo.DateType = .DateType
             psttTempRemInfo.RunDate = .RunDate

@@ -3,9 +3,9 @@ Imports HmReminder
 Imports HmReminder.My
 
 ''' <summary>
-''' The windows reached from the tray menu and the list (settings, backups, address book,
-''' preview, end dialog, about) and MainWin's messages (hot keys, power, macro link), each through
-''' the program's own code; modal windows and message boxes are answered from a timer.
+''' The windows reached from the tray menu and the list (settings, backups, details, body editor,
+''' address book, preview, end dialog, about) and MainWin's messages (hot keys, power, macro link),
+''' each through the program's own code; modal windows and message boxes are answered from a timer.
 ''' </summary>
 Public Class ToolWindowTests
     Inherits HmReminderTestBase
@@ -86,6 +86,23 @@ Public Class ToolWindowTests
     End Sub
 
     <Fact>
+    Public Sub ChoosingAnOpenTrayItemAgainLeavesItsWindowOpen()
+        Dim exAgain As Exception = Nothing
+        Dim bolOpen As Boolean = False
+        StartWith(TwoReminders)
+
+        WhenOpen(Of frmSetupWin)("", Sub(f)
+                            exAgain = Record.Exception(Sub() MyProject.Forms.MainWin.MenuSetup.PerformClick())
+                            bolOpen = f.Visible
+                            f.Close()
+                        End Sub)
+        MyProject.Forms.MainWin.MenuSetup.PerformClick()
+
+        Assert.Null(exAgain)
+        Assert.True(bolOpen)
+    End Sub
+
+    <Fact>
     Public Sub BackupIsListedLookedAtRestoredAndDeleted()
         StartWith(TwoReminders)
         MyProject.Forms.frmRemListWin.Show()
@@ -143,6 +160,55 @@ Public Class ToolWindowTests
         pick(1)
         MyProject.Forms.frmEditWin.AKey.PerformClick()
         Assert.Contains("佐藤 花子 <sato@example.com>", MyProject.Forms.frmEditWin.EditArea.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DetailsOfAReminderWithAHedFileShowAndKeepItsHeader()
+        Dim strHed As String = Path.Combine(DataFolder, "20250107090000.hed")
+        Dim strShown As String = ""
+        File.WriteAllText(strHed, "To: Zoë <zoe@example.com>" & vbCrLf & "Subject: Grüße" & vbCrLf & "Content-Type: text/plain; charset=utf-8" & vbCrLf & vbCrLf)
+        StartWith(TwoReminders.Replace("acc1,boss@example.com,週報,1,2,2/0 9:0,", "acc1,,,1,1,2099/1/5 9:0,"))
+
+        ' Without an address OK stops on a message box, so the window is then only closed.
+        WhenOpen(Of frmRemWin)("", Sub(f)
+                         strShown = f.AddressList.Text & " / " & f.AcSubject.Text
+                         If f.AddressList.Text = "" Then f.Close() Else f.OkKey.PerformClick()
+                     End Sub)
+        With MyProject.Forms.frmRemListWin
+            .Show()
+            .RemList.Items("20250107090000").Selected = True
+            .EditKey.PerformClick()
+        End With
+
+        Assert.Equal("Zoë <zoe@example.com> / Grüße", strShown)
+        Assert.Contains("20250107090000=""acc1,,,1,1,2099/1/5 9:0,", ReadIni())
+        Assert.StartsWith("To: Zoë <zoe@example.com>" & vbCrLf & "Subject: Grüße" & vbCrLf, File.ReadAllText(strHed))
+    End Sub
+
+    <Fact>
+    Public Sub BodyEditorKeepsAUtf8BodyInUtf8()
+        Dim strBody As String = Path.Combine(DataFolder, "body.txt")
+        Dim strText As String = "Dear Zoë," & vbCrLf & "the café bill — €12." & vbCrLf
+        Dim strShown As String = ""
+        StartWith(TwoReminders)
+        File.WriteAllText(strBody, strText)
+        pintRemWinShowMode = 0
+        pstrRemID = ""
+
+        WhenOpen(Of frmEditWin)("OK", Sub(f)
+                          strShown = f.EditArea.Text
+                          f.EditArea.Text = f.EditArea.Text & "Thanks."
+                      End Sub)
+        With MyProject.Forms.frmRemWin
+            .Show()
+            .AddressList.Text = "team@example.com"
+            .AcSubject.Text = "Bill"
+            .BodyFile.Text = strBody
+            .EKey.PerformClick()
+        End With
+
+        Assert.Equal(strText, strShown)
+        Assert.Equal(strText & "Thanks.", File.ReadAllText(strBody, Text.Encoding.UTF8))
     End Sub
 
     <Fact>
