@@ -42,8 +42,9 @@ Public Class frmEditWin
     ''' unchanged file keeps its bytes (a UTF-8 file without a BOM would gain one).
     ''' </summary>
     Public Sub SaveBodyFile()
-        If EditArea.Text <> pclsFS.TextFileReadAll(mstrEditFilename, GetEncodeType()) Then
-            pclsFS.TextFileWrite(mstrEditFilename, EditArea.Text, False, GetEncodeType())
+        Dim encType As clsFileSystem.FILEENCODETYPE = GetEncodeType()
+        If EditArea.Text <> pclsFS.TextFileReadAll(mstrEditFilename, encType) Then
+            pclsFS.TextFileWrite(mstrEditFilename, EditArea.Text, False, encType)
         End If
     End Sub
 

@@ -31,8 +31,9 @@ Public Class RegistrationServices
     Public Function UnregisterAssembly(ByVal assembly As Reflection.Assembly) As Boolean
         Dim intCount As Integer = 0
         For Each t As Type In ComClasses(assembly)
-            If Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("CLSID\" & ClassId(t)) Is Nothing Then Continue For
-            Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("CLSID\" & ClassId(t))
+            Dim strClsid As String = ClassId(t)
+            If Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("CLSID\" & strClsid) Is Nothing Then Continue For
+            Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("CLSID\" & strClsid)
             Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(ProgId(t), False)
             intCount += 1
         Next
