@@ -27,7 +27,8 @@ Public Class ComRegistrar
     Public Function RegisterCOM(DllFilename As String) As Boolean
         On Error Resume Next
         Dim FuncPtr As IntPtr
-        Dim ret As Integer = 0
+        ' Stays non-zero (failure) when the entry point cannot be called or throws.
+        Dim ret As Integer = -1
 
         If CheckFile(DllFilename) = False Then
             Return False
@@ -71,7 +72,8 @@ Public Class ComRegistrar
     Public Function UnRegisterCOM(DllFilename As String) As Boolean
         On Error Resume Next
         Dim FuncPtr As IntPtr
-        Dim ret As Integer = 0
+        ' Stays non-zero (failure) when the entry point cannot be called or throws.
+        Dim ret As Integer = -1
 
         If CheckFile(DllFilename) = False Then
             Return False

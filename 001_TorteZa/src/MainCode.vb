@@ -461,7 +461,7 @@ NEXTPROC:
         End With
 
         With pclsREG
-            .HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
+            .HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
             .SubKey = strSaveLocalMachineRegSection
             .DeleteKey("UninstallKey")
         End With

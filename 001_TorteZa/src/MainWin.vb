@@ -915,7 +915,9 @@ ErrorHandle:
                             Case "MKDIR"
                                 Dim strFileList As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
                                 strFileList = My.Computer.FileSystem.GetFiles(strTmpArgv(1))
-                                If strFileList.Count = 0 Then Files2.DeleteFolder(strTmpArgv(1))
+                                If strFileList.Count = 0 And Files2.GetFileCount(strTmpArgv(1), FileSystemHelper.FileCountMode.FolderOnly) = 0 Then Files2.DeleteFolder(strTmpArgv(1))
+                            Case "MAKESICON"
+                                Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage)
                             Case "COPYFILE"
                                 For intI = 0 To 9
                                     If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then Exit For
@@ -1197,8 +1199,7 @@ ErrorHandle:
       ByVal sender As System.Object,
       ByVal e As System.EventArgs) _
       Handles OkKey.Click
-        ' An error jumps to an empty handler. The click ends silently, and whatever was already
-        ' done stays.
+        ' An error jumps to ErrorHandle, which rolls back what the log names and says so.
         On Error GoTo ErrorHandle
 
 
@@ -1541,7 +1542,7 @@ ErrorHandle:
                     If intPos <> 0 Then
                         strMenuFolder = Mid$(strLine, 1, intPos - 1)
                         Dim strLogFolder() As String
-                        strLogFolder = Split(psttSetup.MenuPath, ",")
+                        strLogFolder = Split(psttSetup.MenuPath, "\")
                         For intI = 0 To strLogFolder.Length - 1
                             strMenuFolder = strMenuFolder & strLogFolder(intI)
                             InfoLog("MKDIR," & strMenuFolder)
@@ -1564,8 +1565,8 @@ ErrorHandle:
                     strArgv = Split(psttSetup.ShortcutInfo, ",")
                     strLine = ""
                     ' ShortcutInfo needs at least four comma-separated fields: title, target,
-                    ' arguments and icon. With fewer, reading strArgv(3) raises and ends in
-                    ' ErrorHandle.
+                    ' arguments and icon. With fewer, reading strArgv(3) raises, and ErrorHandle
+                    ' rolls the install back.
                     If Files2.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.ALLUSERS_DESKTOP, "", strArgv(0), ConvMacro(strArgv(1)), ConvMacro(strArgv(2)), ConvMacro(strArgv(3)), True, strLine) Then
                         strLogInfo2 = "MAKESICON," & strLine
                         InfoLog(strLogInfo2)
@@ -1785,6 +1786,13 @@ ErrorHandle:
 
 
 ErrorHandle:
+        strMsg = "　インストール中にエラーが発生しました。" & vbCrLf & "　" & Err.Description & vbCrLf & "　インストールを中断します。"
+        InfoLabel.Text = "インストールの復元処理中..."
+        My.Application.DoEvents()
+        EndSetup(2)
+        InfoPanel.Visible = False
+        InstallPanel.Visible = True
+        MsgBox(strMsg, vbCritical, Me.Text)
     End Sub
 
     Private Sub MainPanel_Resize(sender As Object, e As EventArgs) Handles MainPanel.Resize

@@ -135,6 +135,7 @@ ExitFunc:
                 objReg = Registry.CurrentUser.OpenSubKey(mstrSubKey, True)
                 If objReg Is Nothing Then Return False
                 objReg.DeleteValue(strKey)
+                objReg.Close()
                 objReg = Nothing
                 '檢查是否已刪除
                 If Me.GetValue(strKey, "", vt) Then Return False
@@ -143,6 +144,7 @@ ExitFunc:
                 objReg = Registry.LocalMachine.OpenSubKey(mstrSubKey, True)
                 If objReg Is Nothing Then Return False
                 objReg.DeleteValue(strKey)
+                objReg.Close()
                 objReg = Nothing
                 '檢查是否已刪除
                 If Me.GetValue(strKey, "", vt) Then Return False
@@ -151,6 +153,7 @@ ExitFunc:
                 objReg = Registry.Users.OpenSubKey(mstrSubKey, True)
                 If objReg Is Nothing Then Return False
                 objReg.DeleteValue(strKey)
+                objReg.Close()
                 objReg = Nothing
                 '檢查是否已刪除
                 If Me.GetValue(strKey, "", vt) Then Return False
@@ -244,6 +247,7 @@ ExitFunc:
                 objReg = Registry.CurrentUser.OpenSubKey(strName, False)
                 ' Checked first because DeleteSubKeyTree throws when the subkey does not exist.
                 If objReg Is Nothing Then Return False
+                objReg.Close()
                 Registry.CurrentUser.DeleteSubKeyTree(strName)
                 objReg = Nothing
                 ' The subkey is opened again to confirm the delete, and False is returned if it
@@ -257,6 +261,7 @@ ExitFunc:
             Case REGTOPKEY.HKEY_LOCAL_MACHINE
                 objReg = Registry.LocalMachine.OpenSubKey(strName, False)
                 If objReg Is Nothing Then Return False
+                objReg.Close()
                 Registry.LocalMachine.DeleteSubKeyTree(strName)
                 objReg = Nothing
                 objReg = Registry.LocalMachine.OpenSubKey(strName, False)
@@ -268,6 +273,7 @@ ExitFunc:
             Case REGTOPKEY.HKEY_USERS
                 objReg = Registry.Users.OpenSubKey(strName, False)
                 If objReg Is Nothing Then Return False
+                objReg.Close()
                 Registry.Users.DeleteSubKeyTree(strName)
                 objReg = Nothing
                 objReg = Registry.Users.OpenSubKey(strName, False)

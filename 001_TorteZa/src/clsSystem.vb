@@ -718,6 +718,7 @@ L0:
     Private Declare Function SetWindowText Lib "user32" Alias "SetWindowTextA" (ByVal hwnd As Integer, ByVal lpString As String) As Integer
     Private Declare Function GetClassName Lib "user32" Alias "GetClassNameA" (ByVal hwnd As Integer, ByVal lpClassName As String, ByVal nMaxCount As Integer) As Integer
     Private Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Integer)
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Integer
 
     ''' <summary>
     ''' The layout must match the native SHFILEINFO, because its marshalled size is passed as
@@ -751,7 +752,9 @@ L0:
 
         ' A zero return means SHGetFileInfo failed and hIcon is not valid.
         If Not hImg.Equals(IntPtr.Zero) Then
-            Dim ResultIcon As Icon = System.Drawing.Icon.FromHandle(shinfo.hIcon)
+            ' The Icon made from the handle does not own it, so a copy is returned and the handle freed.
+            Dim ResultIcon As Icon = System.Drawing.Icon.FromHandle(shinfo.hIcon).Clone()
+            DestroyIcon(shinfo.hIcon)
             Return ResultIcon
         End If
         Return Nothing
@@ -811,7 +814,8 @@ L0:
             End If
         End If
 
-        Return ps.Id
+        ShellEx = ps.Id
+        ps.Dispose()
     End Function
 
     Public Enum FileInfoKind

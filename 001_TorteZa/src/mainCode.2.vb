@@ -88,6 +88,8 @@ Partial Module MainCode
             ' The length covers "$(" through ")". For "$(APPPATH)\a.dll", start is 1, end is 10
             ' and length is 10, giving "$(APPPATH)".
             strMacro = UCase$(Mid$(strOutputString, lngStartMacroPos, lngEndMacroPos - (lngStartMacroPos - 1)))
+            ' An unknown placeholder matches no case and expands to "".
+            strValue = ""
             Select Case (strMacro)
 
                 Case INIMACRO_APPPATH

@@ -44,10 +44,11 @@ Public Class CommandLineTests
     End Sub
 
     ''' <summary>
-    ''' T10 then T9: /swsave stores the password; SetSWCode, which /swcode runs, writes it back.
+    ''' T10 then T9: /swsave stores the password; SetSWCode, which /swcode runs, writes it back;
+    ''' ClearSWData, which the uninstall runs, removes the file and both values.
     ''' </summary>
     <Fact>
-    Public Sub SavedPasswordRepairsTheRegistryValues()
+    Public Sub SavedPasswordRepairsTheRegistryValuesAndTheUninstallClearsThem()
         Dim strDat As String = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.SystemFolder, True) & "\HEInst.pdb"
         Try
             RunTorteZa("/swsave", MainCode.APPTITLE_FOR_HMNETEX, "pa55word")
@@ -58,6 +59,12 @@ Public Class CommandLineTests
             Dim strCode As String = Registry.CurrentUser.OpenSubKey("Software\Evdeza\hmnetex\Config").GetValue("UninstallKey")
             Assert.Equal("pa55word", pclsSYSTEM.ConvPassword2(strCode, clsSystem.PasswordCipherMode.DECODE))
             Assert.Equal(strCode, Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\hmnetex").GetValue("UninstallKey"))
+
+            MainCode.ClearSWData(MainCode.APPTITLE_FOR_HMNETEX)
+
+            Assert.False(File.Exists(strDat))
+            Assert.Null(Registry.CurrentUser.OpenSubKey("Software\Evdeza\hmnetex\Config").GetValue("UninstallKey"))
+            Assert.Null(Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\hmnetex").GetValue("UninstallKey"))
         Finally
             File.Delete(strDat)
         End Try

@@ -13,14 +13,7 @@ Public Class InstallTests
         Assert.True(MainCode.LoadSetupIni())
         Dim strDir As String = Path.Combine(PackageFolder, "inst")
 
-        Dim strMsg As String = RunUntilMessage(
-            Sub()
-                ' CopyWin works with the default instance, as the program does.
-                Dim win As MainWin = Global.TorteZa.My.MyProject.Forms.MainWin
-                win.InstallFolder.Text = strDir
-                win.StartupOpt.Checked = True
-                Click(win, "OkKey_Click")
-            End Sub)
+        Dim strMsg As String = RunInstall(strDir, Sub(win) win.StartupOpt.Checked = True)
 
         Assert.Contains("インストールは正常に完了しました", strMsg)
         Assert.True(File.Exists(Path.Combine(strDir, "sample.exe")))
@@ -45,6 +38,31 @@ Public Class InstallTests
 
         Assert.Contains("missing.txt" & vbCrLf & vbCrLf & "が見つかりません。", strMsg)
         Assert.False(File.Exists(Path.Combine(PackageFolder, "inst", "sample.exe")))
+    End Sub
+
+    ''' <summary>
+    ''' A desktop shortcut setting with two fields fails after the copy and the menu: the install
+    ''' is rolled back from its log and says so.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallRollsBackWhenAStepAfterTheCopyFails()
+        WriteSetupIni(SampleIni.Replace("[Files]", "ShortcutIcon=サンプルツール,$(APPPATH)\sample.exe" & vbCrLf & "[Files]") &
+                      "[Menu]" & vbCrLf & "MenuPath=サンプルツール" & vbCrLf & "MenuItem1=サンプルツール,$(APPPATH)\sample.exe,," & vbCrLf)
+        CopyPackage()
+        Assert.True(MainCode.LoadSetupIni())
+        Dim strDir As String = Path.Combine(PackageFolder, "inst")
+        Dim strMenu As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "applications", "サンプルツール")
+
+        Dim strMsg As String = RunInstall(strDir,
+            Sub(win)
+                win.MenuOpt.Checked = True
+                win.ShortcutOpt.Checked = True
+            End Sub)
+
+        Assert.Contains("インストールを中断します", strMsg)
+        Assert.False(File.Exists(Path.Combine(strDir, "sample.exe")))
+        Assert.False(Directory.Exists(strMenu))
+        Assert.Null(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\sample"))
     End Sub
 
     ''' <summary>
@@ -122,15 +140,16 @@ Public Class InstallTests
     End Sub
 
     ''' <summary>
-    ''' Clicks インストール開始 of the install window on the folder given, and returns the message
-    ''' the install ends with.
+    ''' Clicks インストール開始 of the install window on the folder given, with the options a user
+    ''' ticks, and returns the message the install ends with.
     ''' </summary>
-    Private Shared Function RunInstall(ByVal Folder As String) As String
+    Private Shared Function RunInstall(ByVal Folder As String, Optional ByVal Options As Action(Of MainWin) = Nothing) As String
         Return RunUntilMessage(
             Sub()
                 ' CopyWin works with the default instance, as the program does.
                 Dim win As MainWin = Global.TorteZa.My.MyProject.Forms.MainWin
                 win.InstallFolder.Text = Folder
+                If Options IsNot Nothing Then Options(win)
                 Click(win, "OkKey_Click")
             End Sub)
     End Function

@@ -43,5 +43,7 @@ Public Class SetupIniTests
 
         Assert.Equal("/opt/sample\a.dll", MainCode.ConvMacro("$(APPPATH)\a.dll"))
         Assert.Equal("/opt/TuruKame\Macro", MainCode.ConvMacro("$(HIDEMARUMAILPATH)\Macro"))
+        ' No editor uninstall entry: the mail folder is the fallback.
+        Assert.Equal("/opt/TuruKame\Macro", MainCode.ConvMacro("$(HIDEMARUPATH)\Macro"))
     End Sub
 End Class
