@@ -196,8 +196,9 @@ Public Class BackupListWin
             Else
               .PreDayOpt = "0"
             End If
-            ' Values above 4 are capped, e.g. "7" becomes "4".
-            If CInt(.PreDayOpt) > 4 Then
+            ' Values above 4 are capped, e.g. "7" becomes "4". A field that is no number (a backup
+            ' may hold an entry the start's check removed) is left as read.
+            If Val(.PreDayOpt) > 4 Then
               .PreDayOpt = "4"
             End If
 

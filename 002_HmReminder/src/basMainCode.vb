@@ -1081,18 +1081,20 @@ TRYNEXT:
             strREM = strBuf2
             lngChk = InStr(1, strBuf2, "=")
             psttRemInfo(lngC).RemID = Mid(strBuf2, 1, lngChk - 1)
+            ' Until the subject is read, the raw ID serves as the title, and it is the key to
+            ' delete, also for a runtime error in the fields below.
+            strTitle = psttRemInfo(lngC).RemID
+            strID = psttRemInfo(lngC).RemID
             strBuf2 = Mid(strBuf2, lngChk + 1)
             strBuf = Split(strBuf2, ",")
-            ' Fewer than the seven required fields cannot be repaired; the raw ID serves as the
-            ' title and as the key to delete.
+            ' Fewer than the seven required fields cannot be repaired.
             If strBuf.Length < 7 Then
-                strTitle = psttRemInfo(lngC).RemID
-                strID = psttRemInfo(lngC).RemID
                 GoTo ERR_TRAP
             End If
             With psttRemInfo(lngC)
                 .Account = pclsMF.ConvMacroDecode(strBuf(0))
                 .ToAddress = pclsMF.ConvMacroDecode(strBuf(1))
+                bolUniHeader = False
                 '関数で対応しているなら空なことはない
                 If .ToAddress = "" Then
                     .ToAddress = GetUniHeader(.RemID, HEADERID.Address)
@@ -1142,7 +1144,6 @@ TRYNEXT:
 
                 strTitle = .Subject
                 strID = .RemID
-                bolUniHeader = False
                 bolErrFlg = False
             End With
             With psttRemInfo(lngC)
@@ -1315,8 +1316,9 @@ TRYNEXT:
                     End If
                 End If
 
-                ' Repaired fields are written back in the order they were parsed. To and Subject
-                ' are re-encoded by ConvMacroEncode to match the ConvMacroDecode used on reading.
+                ' Repaired fields are written back in the order they were parsed. Account, To and
+                ' Subject are re-encoded by ConvMacroEncode to match the ConvMacroDecode used on
+                ' reading.
                 If bolErrFlg = True Then
                     pclsMF.InfoErrorLog("MC:CRI(" & CStr(Err.Number) & ":" & Err.Description & strREM & ")")
                     strBuf2 = ""
@@ -1333,7 +1335,7 @@ TRYNEXT:
                     MsgBox(strBuf2, MsgBoxStyle.Information, My.Application.Info.Title)
                     If bolUniHeader = True Then
                         strBuf2 = "" & _
-                            .Account & "," & _
+                            pclsMF.ConvMacroEncode(.Account) & "," & _
                             "," & _
                             "," & _
                             .RunType & "," & _
@@ -1346,7 +1348,7 @@ TRYNEXT:
                             ""
                     Else
                         strBuf2 = "" & _
-                            .Account & "," & _
+                            pclsMF.ConvMacroEncode(.Account) & "," & _
                             pclsMF.ConvMacroEncode(.ToAddress) & "," & _
                             pclsMF.ConvMacroEncode(.Subject) & "," & _
                             .RunType & "," & _
@@ -1431,6 +1433,8 @@ ERR_TRAP:
             MsgBox(strBuf2, MsgBoxStyle.Information, My.Application.Info.Title)
             End
         End If
+        ' The handled error is reset, so ERR_TRAP traps the errors of the restarted scan too.
+        On Error GoTo -1
         GoTo TRYNEXT
 
     End Sub

@@ -163,6 +163,29 @@ Public Class ToolWindowTests
     End Sub
 
     <Fact>
+    Public Sub StartDeletesEachBrokenEntryItNamesAndTheBackupListShowsThem()
+        Dim strBroken As String = "=""acc1,a@example.com,壊れ,1,5,9:0,2099/01/05 09:00:00,0,0,x""" & vbCrLf
+
+        WhenOpen(Of Form)("Yes", Sub(f) WhenOpen(Of Form)("Yes", Sub(g) Return))
+        StartWith(TwoReminders.Replace("[BodyFileList]", "B2" & strBroken & "B3" & strBroken & "[BodyFileList]"))
+
+        Assert.Contains("20250107090000=", ReadIni())
+        Assert.Contains("20250107100000=", ReadIni())
+        Assert.DoesNotContain("B2=", ReadIni())
+        Assert.DoesNotContain("B3=", ReadIni())
+
+        ' The backup made at the start still holds them, and its list shows all four.
+        Dim intLooked As Integer = -1
+        WhenOpen(Of BackupListWin)("", Sub(f)
+                                         intLooked = f.RemList.Items.Count
+                                         f.Close()
+                                     End Sub)
+        MyProject.Forms.EditBackupWin.Show()
+        MyProject.Forms.EditBackupWin.LookKey.PerformClick()
+        Assert.Equal(4, intLooked)
+    End Sub
+
+    <Fact>
     Public Sub DetailsOfAReminderWithAHedFileShowAndKeepItsHeader()
         Dim strHed As String = Path.Combine(DataFolder, "20250107090000.hed")
         Dim strShown As String = ""
