@@ -6,8 +6,10 @@ Public Class EndInfoWin
     Private Sub CancelKey_Click(sender As Object, e As EventArgs) Handles CancelKey.Click
         Timer1.Enabled = False
         Me.Text = "秀丸リマインダ終了確認"
-        ' This handler does not close the form; it only stops the countdown and shows the message.
+        ' The countdown stops, the message is shown and the form closes; MainWin then does not exit.
         MsgBox("秀丸リマインダの終了処理をキャンセルしました", MsgBoxStyle.Information, My.Application.Info.Title)
+        pbolEndInfoDialogResult = False
+        Me.Close()
     End Sub
 
     Private Sub CloseKey_Click(sender As Object, e As EventArgs) Handles CloseKey.Click
@@ -31,9 +33,8 @@ Public Class EndInfoWin
         Select Case e.KeyCode
 
             Case Keys.Escape
-                ' Escape takes the exit path, not CancelKey. Passing Nothing is fine because
-                ' CloseKey_Click never reads e.
-                CloseKey_Click(sender, Nothing)     ' ESCキーでキャンセル終了
+                ' Passing Nothing is fine because CancelKey_Click never reads e.
+                CancelKey_Click(sender, Nothing)     ' ESCキーでキャンセル終了
 
         End Select
     End Sub
@@ -67,7 +68,7 @@ Public Class EndInfoWin
             ' twice that height.
             InfoLabel.Height = Label1.Height * 2
             Label3.Text = "次回起動予定日時(&T):"
-            NextRunDate.MinDate = Now
+            NextRunDate.MinDate = Today
             ' NextRunDate must be placed before Label3, because Label3 is centred on NextRunDate's
             ' top and height.
             .Move(NextRunDate, Label3.Width + .FORMMARGIN + .FORMMARGIN_H, InfoLabel.Top + InfoLabel.Height + .FORMMARGIN_H, -1, -1)

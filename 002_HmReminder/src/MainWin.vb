@@ -207,15 +207,16 @@ Public Class MainWin
     Private Sub MenuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuExit.Click
         ' With a run window the next start is the window's opening, so the reminders due before it
         ' are listed and the answer decides; otherwise EndInfoWin lists those due before the start
-        ' time the user gives.
+        ' time the user gives, and its 終了しない (or Escape) cancels.
         If psttEnvInfo.RunDateOpt = 1 Then
             pstrEndInfoDialogMessage = "　秀丸リマインダを終了しますか？" & vbCrLf & "　次回の起動予定日時までに実行予定時間を迎えるリマインダ:"
             pbolEndInfoDialogResult = False
             EndMesWin.ShowDialog()
-            If pbolEndInfoDialogResult = False Then Exit Sub
         Else
+            pbolEndInfoDialogResult = True
             EndInfoWin.ShowDialog()
         End If
+        If pbolEndInfoDialogResult = False Then Exit Sub
         Me.Close()
     End Sub
 End Class

@@ -132,9 +132,9 @@ Public Class frmAddBookWin
                 Else
                     If (Not nd Is Nothing) Then
                         Do
-                            ' Val reads only the leading digits, so the level is taken back out of
-                            ' the key, which starts with the group line.
-                            laystpBak = CInt(Val(Mid(nd.Name, 2)))
+                            ' The level is the one digit after "G" in the key, which starts with
+                            ' the group line; the name after it may hold digits too.
+                            laystpBak = CInt(Val(Mid(nd.Name, 2, 1)))
                             If (laystpBak = laystp) Then    ' 同じ階層にノード追加・・・(default)
                                 nd = nd.Parent
                                 pos = InStr(1, tt, " ", CompareMethod.Text)

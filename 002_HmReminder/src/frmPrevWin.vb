@@ -75,7 +75,13 @@ Public Class frmPrevWin
         Timer1.Enabled = False
 
         '本文ファイルを再チェック
-        ReadBodyFile()
+        Try
+            ReadBodyFile()
+        Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+            ' The editor is still writing, locking or deleting the file: the next tick reads it
+            ' again.
+            mdateFileDate = Nothing
+        End Try
         If Not Me.IsDisposed Then
             Timer1.Enabled = True
         End If

@@ -66,12 +66,14 @@ Public Class frmSuspendInfoWin
 
     Private Sub OkKey_Click(sender As Object, e As EventArgs) Handles OkKey.Click
         pbolResult = True
+        CloseTimer.Enabled = False
         ' Hiding keeps the form alive, so the caller can still read pbolResult.
         Hide()
     End Sub
 
     Private Sub CancelKey_Click(sender As Object, e As EventArgs) Handles CancelKey.Click
         pbolResult = False
+        CloseTimer.Enabled = False
         Hide()
     End Sub
 End Class

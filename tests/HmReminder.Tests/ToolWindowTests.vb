@@ -163,6 +163,17 @@ Public Class ToolWindowTests
     End Sub
 
     <Fact>
+    Public Sub AddressBookPutsADeeperGroupUnderAGroupNamedWithDigits()
+        File.WriteAllText(Path.Combine(BaseFolder, "Home", "AdrBook.txt"), "G1 2024" & vbCrLf & "G2 営業" & vbCrLf, Text.Encoding.GetEncoding(932))
+        StartWith(TwoReminders)
+
+        Using objWin As New frmAddBookWin
+            objWin.Show()
+            Assert.Equal("営業", objWin.TreeView.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode).Single().Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartDeletesEachBrokenEntryItNamesAndTheBackupListShowsThem()
         Dim strBroken As String = "=""acc1,a@example.com,壊れ,1,5,9:0,2099/01/05 09:00:00,0,0,x""" & vbCrLf
 
@@ -252,6 +263,16 @@ Public Class ToolWindowTests
             Application.DoEvents()
         Loop
         Assert.Equal("請求書を送る", MyProject.Forms.frmPrevWin.PrevArea.Text)
+
+        ' A tick while the editor holds the file open reads it at the next tick.
+        File.WriteAllText(strBody, "請求書を送ります", Text.Encoding.GetEncoding(932))
+        File.SetLastWriteTime(strBody, Now.AddMinutes(2))
+        Dim tick = Sub() GetType(Timer).GetMethod("OnTick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MyProject.Forms.frmPrevWin.Timer1, {EventArgs.Empty})
+        Using objLock As New FileStream(strBody, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            tick()
+        End Using
+        tick()
+        Assert.Equal("請求書を送ります", MyProject.Forms.frmPrevWin.PrevArea.Text)
         MyProject.Forms.frmPrevWin.Close()
     End Sub
 
@@ -264,6 +285,35 @@ Public Class ToolWindowTests
 
         Assert.Equal({"月次請求"}, MyProject.Forms.EndInfoWin.RemList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
         MyProject.Forms.EndInfoWin.CloseKey.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub ExitDialogRefreshesForTheCurrentMinuteAndEscapeCancelsTheExit()
+        Dim exRefresh As Exception = Nothing
+        Dim bolExit As Boolean = False
+        StartWith(TwoReminders)
+        Dim hWin As IntPtr = MyProject.Forms.MainWin.Handle   ' a window, as in the tray
+        AddHandler MyProject.Forms.MainWin.FormClosing, Sub(s, e)
+                                                          bolExit = True
+                                                          e.Cancel = True
+                                                      End Sub
+        Do While Now.Second > 50
+            Threading.Thread.Sleep(1000)
+        Loop
+
+        WhenOpen(Of EndInfoWin)("", Sub(f)
+                          f.NextRunDate.Value = Now
+                          f.NextRunH.Value = Now.Hour
+                          f.NextRunM.Value = Now.Minute
+                          exRefresh = Record.Exception(Sub() f.RKey.PerformClick())
+                          WhenOpen(Of Form)("OK", Sub(m) Return)
+                          GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Escape)})
+                      End Sub)
+        MyProject.Forms.MainWin.MenuExit.PerformClick()
+
+        Assert.Null(exRefresh)
+        Assert.False(MyProject.Forms.EndInfoWin.Visible)
+        Assert.False(bolExit)
     End Sub
 
     <Fact>
@@ -321,6 +371,13 @@ Public Class ToolWindowTests
         MyProject.Forms.MainWin.CheckSuspendReturn()
         Assert.False(MyProject.Forms.frmSuspendInfoWin.pbolResult)
         Assert.False(pbolTimerResult)
+        ' The answer stops the countdown, so it cannot answer OK later; the next question counts again.
+        Assert.False(MyProject.Forms.frmSuspendInfoWin.CloseTimer.Enabled)
+        Dim bolCounting As Boolean = False
+        pbolTimerResult = True
+        WhenOpen(Of frmSuspendInfoWin)("キャンセル", Sub(f) bolCounting = f.CloseTimer.Enabled)
+        MyProject.Forms.MainWin.CheckSuspendReturn()
+        Assert.True(bolCounting)
     End Sub
 
     <Fact>
