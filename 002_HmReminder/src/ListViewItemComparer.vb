@@ -85,12 +85,13 @@ Public Class ListViewItemComparer
         Dim result As Integer = 0
         Dim itemX As ListViewItem = CType(x, ListViewItem)
         Dim itemY As ListViewItem = CType(y, ListViewItem)
+        Dim cmod As ComparerMode = _mode
 
         ' 項目が足りない場合
-        If itemY.SubItems.Count <= _column Then Return 0
+        If itemX.SubItems.Count <= _column OrElse itemY.SubItems.Count <= _column Then Return 0
         ' 比較モードを変更
-        If (_columnModes IsNot Nothing) AndAlso (_columnModes.Length > _column) Then _mode = _columnModes(_column)
-        Select Case _mode
+        If (_columnModes IsNot Nothing) AndAlso (_columnModes.Length > _column) Then cmod = _columnModes(_column)
+        Select Case cmod
             Case ComparerMode.[String]
                 ' The comparison follows the current culture's string rules.
                 result = [String].Compare(itemX.SubItems(_column).Text, itemY.SubItems(_column).Text)

@@ -371,9 +371,9 @@ L1:
         Select Case SetMode
             Case True
                 ' SWP_NOSIZE and SWP_NOMOVE make the zeros ignored, so only the z-order changes.
-                SetWindowPos(WHwnd, HWND_TOPMOST, 0, 0, 0, 0, SWP_NOSIZE Or SWP_NOMOVE)
+                Return SetWindowPos(WHwnd, HWND_TOPMOST, 0, 0, 0, 0, SWP_NOSIZE Or SWP_NOMOVE) <> 0
             Case False
-                SetWindowPos(WHwnd, HWND_NOTOPMOST, 0, 0, 0, 0, SWP_NOSIZE Or SWP_NOMOVE)
+                Return SetWindowPos(WHwnd, HWND_NOTOPMOST, 0, 0, 0, 0, SWP_NOSIZE Or SWP_NOMOVE) <> 0
         End Select
     End Function
     Public Function GetTaskBarSize(ByRef IPoint As Point, ByRef ISize As Size) As Boolean
@@ -423,9 +423,9 @@ L1:
         Return True
     End Function
     ''' <summary>
-    ''' MaskKeyCode is a bit set: 1 = Shift, 2 = Ctrl, 4 = Alt. It is mapped to the RegisterHotKey
-    ''' MOD_ flags. Any value outside 1-7 registers the key with no modifier. ConvKeyCodeToText
-    ''' reads the same bit set.
+    ''' MaskKeyCode is the code frmSetupWin stores: 1 Shift, 2 Ctrl, 3 Ctrl+Shift, 4 Alt, 5 Ctrl+Alt,
+    ''' 6 Alt+Shift, 7 all three. It is mapped to the RegisterHotKey MOD_ flags. Any value outside
+    ''' 1-7 registers the key with no modifier. ConvKeyCodeToText reads the same code.
     ''' </summary>
     Public Function SetHotKey(ByVal HWnd As IntPtr, ByVal HotKeyID As Integer, ByVal MaskKeyCode As Integer, ByVal KeyCode As Integer) As Boolean
         Dim Key1 As Integer
@@ -522,14 +522,14 @@ L1:
         OLDSTRLen = Len(OldStr)
 
         Do
-            ' The match is case-insensitive (CompareMethod.Text), and each search starts again
-            ' from the first character of the updated string.
-            WKIndex = InStr(1, WKStr, OldStr, CompareMethod.Text)
+            ' The match is case-insensitive (CompareMethod.Text), and each search starts after the
+            ' text just put in, so NewStr is never searched again.
+            WKIndex = InStr(WKIndex + 1, WKStr, OldStr, CompareMethod.Text)
             If WKIndex = 0 Then
                 Exit Do
             End If
             WKStr = Left(WKStr, WKIndex - 1) & NewStr & Mid(WKStr, WKIndex + OLDSTRLen)
-            WKIndex = 0
+            WKIndex = WKIndex + Len(NewStr) - 1
         Loop
 
         Return WKStr
@@ -1034,10 +1034,11 @@ Err:
         With AForm
             ' While maximized, only State is written. The Left, Top, Width and Height from the
             ' last normal-state save stay in place, so a later restore brings back the
-            ' un-maximized bounds.
+            ' un-maximized bounds. While minimized nothing is written, so the form does not come
+            ' back off screen or minimized.
             If .WindowState = FormWindowState.Maximized Then
                 RegistorySave("State", CInt(.WindowState))
-            Else
+            ElseIf .WindowState = FormWindowState.Normal Then
                 RegistorySave("Left", .Left)
                 RegistorySave("Top", .Top)
                 RegistorySave("Width", .Width)
@@ -1270,7 +1271,8 @@ eL1:
                 P.WaitForExit(WaitTime)
             End If
         End If
-        Return P.Id
+        ShellEx = P.Id
+        P.Dispose()
 
     End Function
 

@@ -5,7 +5,7 @@ Imports System.IO
 Imports Microsoft.VisualBasic.FileIO
 
 Public Class clsFileSystem
-    Private Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal dwFlags As Long) As Long
+    Private Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal dwFlags As Integer) As Integer
 
     Private Const MOVEFILE_COPY_ALLOWED As Integer = 2
     Private Const MOVEFILE_DELAY_UNTIL_REBOOT As Integer = 4
@@ -74,11 +74,11 @@ Public Class clsFileSystem
         Dim sMessageList() As String = New String() {}
         Dim l As Integer = 0
 
-        ' ReDim makes l + 1 slots but fills only slot l - 1, so the result always ends with one
-        ' extra Nothing slot. Two matches give a length of 3. No matches give an empty array.
+        ' Each match adds one slot, so two matches give a length of 2. No matches give an empty
+        ' array.
         l = 1
         For Each strTemp In My.Computer.FileSystem.GetFiles(ParentFolder, FileIO.SearchOption.SearchTopLevelOnly, FileExt)
-            ReDim Preserve sMessageList(l)
+            ReDim Preserve sMessageList(l - 1)
             sMessageList(l - 1) = strTemp
             l = l + 1
         Next
@@ -158,7 +158,8 @@ Public Class clsFileSystem
         ' file at the next restart.
         lResult = CInt(MoveFileEx(Filename, sFilename, MOVEFILE_DELAY_UNTIL_REBOOT))
 
-        If lResult = 0 Then
+        ' MoveFileEx returns nonzero when the request is recorded.
+        If lResult <> 0 Then
             DeleteFileForReboot = True
         Else
             DeleteFileForReboot = False

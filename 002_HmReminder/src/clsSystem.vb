@@ -178,6 +178,8 @@ Public Class clsSystem
 
         End Select
 
+        Return Res <> 0
+
     End Function
 
     '-----------------------------------------------------------------------------------

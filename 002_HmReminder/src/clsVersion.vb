@@ -212,6 +212,7 @@ Public Class clsVersion
         End If
 
         ShellEx = prType.Id
+        prType.Dispose()
         Exit Function
 ERR_SHELL:
         Return 0

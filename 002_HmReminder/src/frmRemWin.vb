@@ -2256,6 +2256,7 @@ LocalERR:
                        My.Application.Info.Title)
                 Exit Sub
             End If
+            pclsFS.DeleteFile(strFolder & "\hmreminder.tmp", clsFileSystem.FILEDELETEMODE.NoMessage)
         End If
 
         ' *** 本文ファイルの文字コードを変換する

@@ -1287,8 +1287,8 @@ Public Class frmSetupWin
             Case Else
                 Dim intWk1 As Integer = 0
 
-                ' The modifier mask is Shift = 1, Ctrl = 2 and Alt = 4, summed. For example,
-                ' Ctrl+Alt gives 5 and Ctrl+Shift+Alt gives 7. ConvKeyCodeToText and the stored
+                ' The modifier code is 1 Shift, 2 Ctrl, 3 Ctrl+Shift, 4 Alt, 5 Ctrl+Alt, 6 Shift+Alt
+                ' and 7 all three (not a bit set). ConvKeyCodeToText, SetHotKey and the stored
                 ' MaskKeyCode2 use the same encoding.
                 If e.Shift = True And e.Control = False And e.Alt = False Then
                     intWk1 = 1

@@ -123,4 +123,45 @@ Public Class ReminderTests
 
         Assert.Equal("請求書を送ってください。", File.ReadAllText(strBody, Text.Encoding.GetEncoding(932)))
     End Sub
+
+    <Fact>
+    Public Sub SortComparerSkipsShortItemsAndUsesEachColumnsOwnMode()
+        Dim objSorter As New ListViewItemComparer With {.ColumnModes = {ListViewItemComparer.ComparerMode.String, ListViewItemComparer.ComparerMode.DateTime}, .Column = 1}
+        Dim itemDate As New Windows.Forms.ListViewItem({"b", "2099/01/05 09:00:00"})
+
+        Assert.Equal(0, objSorter.Compare(New Windows.Forms.ListViewItem("件名"), itemDate))
+        Assert.True(objSorter.Compare(New Windows.Forms.ListViewItem({"a", "2099/01/04 09:00:00"}), itemDate) < 0)
+        ' Column 2 has no mode of its own and compares as text.
+        objSorter.Column = 2
+        Assert.True(objSorter.Compare(New Windows.Forms.ListViewItem({"a", "x", "abc"}), New Windows.Forms.ListViewItem({"b", "y", "abd"})) < 0)
+    End Sub
+
+    <Fact>
+    Public Sub ConvMacroReplacesEachMatchOnceEvenWhenTheNewTextHoldsIt()
+        Assert.Equal("[Tag] und [Tag]", pclsMF.ConvMacro("tag und TAG", "tag", "[Tag]"))
+        Assert.Equal("a,b", pclsMF.ConvMacro("a,,,b", ",,", ""))
+    End Sub
+
+    <Fact>
+    Public Sub SaveFormStyleKeepsTheLastNormalPlaceWhileMinimized()
+        Using objForm As New Windows.Forms.Form With {.Name = "TestWin", .Left = 40}
+            pclsMF.SaveFormStyle(objForm, "Software\Evdeza\HmReminder")
+            objForm.WindowState = Windows.Forms.FormWindowState.Minimized
+            objForm.Left = -32000
+            pclsMF.SaveFormStyle(objForm, "Software\Evdeza\HmReminder")
+        End Using
+
+        Assert.Equal(40, CInt(pclsMF.RegistoryGet("Left", -1)))
+        Assert.Equal(0, CInt(pclsMF.RegistoryGet("State", -1)))
+    End Sub
+
+    <Fact>
+    Public Sub FileListHoldsEachMatchOnceAndARefusedDeleteAtRestartIsFalse()
+        File.WriteAllText(Path.Combine(DataFolder, "hmreminder.ini"), "")
+        File.WriteAllText(Path.Combine(DataFolder, "hmreminder20990105090000.ini"), "")
+
+        Assert.Equal(2, pclsFS.GetFileList(DataFolder, "hmreminder*.ini").Length)
+        ' This machine records no delete at restart: MoveFileEx answers 0.
+        Assert.False(pclsFS.DeleteFileForReboot(Path.Combine(DataFolder, "hmreminder.ini")))
+    End Sub
 End Class
