@@ -50,6 +50,7 @@ Public Class clsSystem
     ''' </summary>
     Private Declare Function GetClassName Lib "user32" Alias "GetClassNameA" (ByVal hwnd As Integer, ByVal lpClassName As String, ByVal nMaxCount As Integer) As Integer
     Private Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Integer)
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Integer
     Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, ByVal lpsz2 As String) As Integer
     Private Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer) As Integer
     Private Declare Function SetWindowPos Lib "user32" (ByVal hWnd As Integer, ByVal hWndInsertAfter As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
@@ -963,7 +964,9 @@ L0:
         ' A zero return means SHGetFileInfo failed, and Nothing is returned.
         If Not (Ret.Equals(IntPtr.Zero)) Then
 
-            Dim Icn As Icon = Icon.FromHandle(Sfiw.hIcon)
+            ' The Icon made from the handle does not own it, so a copy is returned and the handle freed.
+            Dim Icn As Icon = Icon.FromHandle(Sfiw.hIcon).Clone()
+            DestroyIcon(Sfiw.hIcon)
 
             Return Icn
 
