@@ -13,24 +13,24 @@ Public Class CopyWin
     Private Sub CopyWin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'コントロールの表示位置
-        MainCode.Control.Move(CopyFileName, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, -1, -1)
-        MainCode.Control.Move(PB, CopyFileName.Left, CopyFileName.Top + CopyFileName.Height + MainCode.Control.FORMMARGIN / 2, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, MainCode.Control.FORMMARGIN * 2)
+        pclsCONTROL.Move(CopyFileName, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, -1, -1)
+        pclsCONTROL.Move(PB, CopyFileName.Left, CopyFileName.Top + CopyFileName.Height + pclsCONTROL.FORMMARGIN / 2, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, pclsCONTROL.FORMMARGIN * 2)
         CancelKey.Text = "キャンセル"
-        CancelKey.Width = MainCode.Control.BUTTONWIDTH
+        CancelKey.Width = pclsCONTROL.BUTTONWIDTH
         CopyFileName.Text = CancelKey.Text
         ' The auto-sized label measures the caption text, and the button is widened to fit it plus
         ' margins.
-        If CopyFileName.Width + MainCode.Control.FORMMARGIN * 2 >= MainCode.Control.BUTTONWIDTH Then
+        If CopyFileName.Width + pclsCONTROL.FORMMARGIN * 2 >= pclsCONTROL.BUTTONWIDTH Then
 
-            CancelKey.Width = CopyFileName.Width + MainCode.Control.FORMMARGIN * 2
+            CancelKey.Width = CopyFileName.Width + pclsCONTROL.FORMMARGIN * 2
         End If
 
         ' The label was only used to measure the caption and is cleared before showing file names.
         CopyFileName.Text = ""
-        MainCode.Control.Move(CancelKey, Me.ClientRectangle.Width - (MainCode.Control.FORMMARGIN + CancelKey.Width), PB.Top + PB.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+        pclsCONTROL.Move(CancelKey, Me.ClientRectangle.Width - (pclsCONTROL.FORMMARGIN + CancelKey.Width), PB.Top + PB.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
 
         'フォームの高さ
-        Me.Height = CancelKey.Top + CancelKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
+        Me.Height = CancelKey.Top + CancelKey.Height + pclsCONTROL.FORMMARGIN + pclsCONTROL.FORMMARGIN / 2 + pclsCONTROL.GetFormTitleHeight()
 
         ' Esc triggers CancelKey, which only sets the cancel flag.
         Me.CancelButton = CancelKey
@@ -100,7 +100,7 @@ Public Class CopyWin
         systempath = pobjMF.GetSystemFolder
 
         'セットアッププログラムを自分自身のフォルダにコピー
-        Files2.CopyFile(pstrMyFilename, pstrRunPath, pstrSetupPath, True)
+        pclsFiles.CopyFile(pstrMyFilename, pstrRunPath, pstrSetupPath, True)
 
         ' Files is read from index 1. The first entry with an empty Filename ends the list, and at
         ' most 1000 entries are handled.
@@ -149,7 +149,7 @@ Public Class CopyWin
                 End If
 
                 'File copy
-                If Files2.CheckFile(InstallPathver & "\" & .Filename) = True Then
+                If pclsFiles.CheckFile(InstallPathver & "\" & .Filename) = True Then
 
                     Select Case .CopyFlg
 
@@ -170,22 +170,22 @@ Public Class CopyWin
 
                             errmsg = ""
                             Dim datesrc As Date
-                            datesrc = CDate(Files2.GetFileInfo(pstrRunPath & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
+                            datesrc = CDate(pclsFiles.GetFileInfo(pstrRunPath & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
                             errmsg = "日付　 ： " & datesrc & vbCrLf
                             Dim ssrc As Integer
                             ' A length above Integer.MaxValue overflows CInt, and the assignment
                             ' is then skipped.
-                            ssrc = CInt(Files2.GetFileInfo(pstrRunPath & "\" & .Filename, FileSystemHelper.FileInfoItem.Length))
+                            ssrc = CInt(pclsFiles.GetFileInfo(pstrRunPath & "\" & .Filename, FileSystemHelper.FileInfoItem.Length))
                             errmsg = errmsg & "サイズ ： " & Format(ssrc, "###,###,###,###") & "byte" & vbCrLf
                             OverWriteWin.SFileInfo.Text = errmsg
 
                             errmsg = ""
                             Dim datedest As Date
-                            datedest = CDate(Files2.GetFileInfo(InstallPathver & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
+                            datedest = CDate(pclsFiles.GetFileInfo(InstallPathver & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
                             errmsg = "日付　 ： " & datedest & vbCrLf
                             Dim ssdest As Integer
                             ' The same CInt overflow applies to the destination file length.
-                            ssdest = CInt(Files2.GetFileInfo(InstallPathver & "\" & .Filename, FileSystemHelper.FileInfoItem.Length))
+                            ssdest = CInt(pclsFiles.GetFileInfo(InstallPathver & "\" & .Filename, FileSystemHelper.FileInfoItem.Length))
                             errmsg = errmsg & "サイズ ： " & Format(ssdest, "###,###,###,###") & "byte" & vbCrLf
                             OverWriteWin.DFileInfo.Text = errmsg
 
@@ -202,8 +202,8 @@ Public Class CopyWin
                             '日付の新しいもの上書き
                             Dim datesrc As Date
                             Dim datedest As Date
-                            datesrc = CDate(Files2.GetFileInfo(pstrRunPath & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
-                            datedest = CDate(Files2.GetFileInfo(InstallPathver & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
+                            datesrc = CDate(pclsFiles.GetFileInfo(pstrRunPath & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
+                            datedest = CDate(pclsFiles.GetFileInfo(InstallPathver & "\" & .Filename, FileSystemHelper.FileInfoItem.LastWriteTime))
 
                             ' A result of zero or more means the installed file is as new as or
                             ' newer than the source, so it is kept. For example, source 10:00:00
@@ -278,12 +278,12 @@ Public Class CopyWin
                         Do
                             If j = 0 Then
                                 movepathname = bodyfilename & ".org"
-                                If Files2.CheckFile(InstallPathver & "\" & movepathname) = False Then
+                                If pclsFiles.CheckFile(InstallPathver & "\" & movepathname) = False Then
                                     Exit Do
                                 End If
                             Else
                                 movepathname = bodyfilename & ".org" & j
-                                If Files2.CheckFile(InstallPathver & "\" & movepathname) = False Then
+                                If pclsFiles.CheckFile(InstallPathver & "\" & movepathname) = False Then
                                     Exit Do
                                 End If
                             End If
@@ -292,7 +292,7 @@ Public Class CopyWin
                         Loop
                         ' The existing file must be moved aside first, because the copy below runs
                         ' without overwrite.
-                        If Files2.Rename(InstallPathver & "\" & .Filename, movepathname) = False Then
+                        If pclsFiles.Rename(InstallPathver & "\" & .Filename, movepathname) = False Then
                             errmsg = ""
                             errmsg = "　指定ファイルのバックアップができませんでした。" & vbCrLf
                             MsgBox(errmsg, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, MainWin.Text)
@@ -412,7 +412,7 @@ Public Class CopyWin
                         x86path = buf1.Substring(0, buf1.Length - 4) & "_x86.exe"
 
                         'ファイルチェック
-                        If Files2.CheckFile(x86path) = False Then
+                        If pclsFiles.CheckFile(x86path) = False Then
                             ' Without the helper, 32-bit registration and the wait for its log are
                             ' skipped for this entry.
                             GoTo NEXTJOBFRK
@@ -426,8 +426,8 @@ Public Class CopyWin
                         ' so the next entry waits for a fresh one.
                         timecnt = System.Environment.TickCount
                         Do
-                            If Files2.CheckFile(pstrTempFolder & "\asmreg.log") = True Then
-                                Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                            If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") = True Then
+                                pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                 Exit Do
                             Else
                                 My.Application.DoEvents()
@@ -462,7 +462,7 @@ Public Class CopyWin
                     Dim ssRegComp As String
                     ssRegComp = systempath & "\regsvr32.exe"
                     'regsvr32.exe ファイルチェック
-                    If Files2.CheckFile(ssRegComp) Then
+                    If pclsFiles.CheckFile(ssRegComp) Then
                         ' /s suppresses regsvr32 dialogs, so a failed registration is not
                         ' reported, and REGCOM is logged regardless.
                         pobjMF.ShellEx(ssRegComp, " /s " & """" & ss & """", MyFunction.SHEX.shexWSHidden, True, 0)
@@ -475,7 +475,7 @@ Public Class CopyWin
                     systempath = buffolder & "\SysWOW64"
                     ssRegComp = systempath & "\regsvr32.exe"
                     'regsvr32.exe ファイルチェック
-                    If Files2.CheckFile(ssRegComp) Then
+                    If pclsFiles.CheckFile(ssRegComp) Then
                         pobjMF.ShellEx(ssRegComp, " /s " & """" & ss & """", MyFunction.SHEX.shexWSHidden, True, 0)
                     End If
 

@@ -60,11 +60,11 @@ Partial Module MainCode
     REM グローバル変数 ========================================================================
     Public pobjMF As New MyFunction
     Public pobjINI As New inicls
-    Public Com As New ComRegistrar
+    Public pclsCOM As New ComRegistrar
     Public pclsSYSTEM As New clsSystem
     Public pclsREG As New RegistryHelper
-    Public Files2 As New FileSystemHelper
-    Public Control As New clsControl
+    Public pclsFiles As New FileSystemHelper
+    Public pclsCONTROL As New clsControl
     Public pclsFS As New clsFileSystem
 
     Public pstrRunPath As String
@@ -370,7 +370,7 @@ NEXTPROC:
                 ' With fewer fields, the indexing below throws.
                 strShortCutParams = Split(pobjMF.CutQuote(Param), ",")
                 Dim strShortCutResult As String = ""
-                Files2.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.CURRENTUSERS_STARTUP, "", _
+                pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.CURRENTUSERS_STARTUP, "", _
                                         strShortCutParams(0), _
                                         strShortCutParams(1), _
                                         strShortCutParams(2), _
@@ -378,7 +378,7 @@ NEXTPROC:
                                         True, strShortCutResult)
                 ' The shortcut result is written next to the executable in Shift-JIS.
                 Dim strLogfilename As String = My.Application.Info.DirectoryPath & "\startup.log"
-                Files2.TextFileWrite(strLogfilename, strShortCutResult, False, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                pclsFiles.TextFileWrite(strLogfilename, strShortCutResult, False, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
         End Select
 
     End Sub
@@ -420,8 +420,8 @@ NEXTPROC:
 
             ' The old file is deleted first, so a shorter new cipher never leaves stale bytes
             ' behind.
-            If Files2.CheckFile(strSaveDatFilepath) Then
-                Files2.DeleteFile(strSaveDatFilepath, FileSystemHelper.FILEDELETEMODE.NoMessage)
+            If pclsFiles.CheckFile(strSaveDatFilepath) Then
+                pclsFiles.DeleteFile(strSaveDatFilepath, FileSystemHelper.FILEDELETEMODE.NoMessage)
             End If
             My.Computer.FileSystem.WriteAllBytes(strSaveDatFilepath, bytCipher, False)
 
@@ -450,8 +450,8 @@ NEXTPROC:
         End Select
 
         ' Deletion happens only if the file exists, so a repeated call causes no error.
-        If Files2.CheckFile(strSaveDatFilepath) Then
-            Files2.DeleteFile(strSaveDatFilepath, FileSystemHelper.FILEDELETEMODE.NoMessage)
+        If pclsFiles.CheckFile(strSaveDatFilepath) Then
+            pclsFiles.DeleteFile(strSaveDatFilepath, FileSystemHelper.FILEDELETEMODE.NoMessage)
         End If
 
         With pclsREG
@@ -472,7 +472,7 @@ NEXTPROC:
     ''' Appends one line to the setup log in Shift-JIS, with no time stamp.
     ''' </summary>
     Public Sub InfoLog(ByVal Message As String)
-        Files2.TextFileWrite(pstrSetupLogFilename, Message & vbCrLf, True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+        pclsFiles.TextFileWrite(pstrSetupLogFilename, Message & vbCrLf, True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
     End Sub
 
     ''' <summary>
@@ -559,7 +559,7 @@ NEXTPROC:
                 Exit Sub
         End Select
 
-        If Not Files2.CheckFile(strSaveDatFilepath) Then Exit Sub
+        If Not pclsFiles.CheckFile(strSaveDatFilepath) Then Exit Sub
         Try
             strCode = System.Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(My.Computer.FileSystem.ReadAllBytes(strSaveDatFilepath), Nothing, DataProtectionScope.LocalMachine))
         Catch ex As Exception

@@ -20,7 +20,7 @@ Partial Public Class MainWin
 
         ' Any UninstallString containing \setup_s.exe, wherever the file sits, is enough to keep
         ' it.
-        If Files2.CheckFile(pstrSystemFolder & "\setup_s.exe") Then
+        If pclsFiles.CheckFile(pstrSystemFolder & "\setup_s.exe") Then
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
             pclsREG.SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall"
             intI = pclsREG.GetSubkeys(strSubkeys)
@@ -34,7 +34,7 @@ Partial Public Class MainWin
                     End If
                 Next
                 If Not bolFoundFlg Then
-                    Files2.DeleteFile(pstrSystemFolder & "\setup_s.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                    pclsFiles.DeleteFile(pstrSystemFolder & "\setup_s.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
                 End If
             End If
         End If
@@ -42,7 +42,7 @@ Partial Public Class MainWin
         bolFoundFlg = False
         ' For torteza.exe, the full system-folder path must appear in the UninstallString,
         ' compared ignoring case.
-        If Files2.CheckFile(pstrSystemFolder & "\torteza.exe") Then
+        If pclsFiles.CheckFile(pstrSystemFolder & "\torteza.exe") Then
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
             pclsREG.SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall"
             intI = pclsREG.GetSubkeys(strSubkeys)
@@ -56,7 +56,7 @@ Partial Public Class MainWin
                     End If
                 Next
                 If Not bolFoundFlg Then
-                    Files2.DeleteFile(pstrSystemFolder & "\torteza.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                    pclsFiles.DeleteFile(pstrSystemFolder & "\torteza.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
                 End If
             End If
         End If
@@ -88,7 +88,7 @@ Partial Public Class MainWin
         ' ScaleLabel is 71 pixels wide at the design font. Its real width gives the scale for all
         ' sizes. For example, a width of 142 gives 2.0, so the form starts at 900 by 800.
         pintScaleW = dblScaleW
-        MainCode.Control.SIZEPARAM = dblScaleW
+        pclsCONTROL.SIZEPARAM = dblScaleW
 
 
         '***** 変数の初期化 *****
@@ -104,7 +104,7 @@ Partial Public Class MainWin
         pstrLogHead = Mid$(pstrLogHead, 1, intPos - 1)
         pobjMF.ErrorFileName = My.Application.Info.DirectoryPath & "\" & pstrLogHead & ".err"
 
-        pstrSystemFolder = Files2.GetSystemFolder()
+        pstrSystemFolder = pclsFiles.GetSystemFolder()
         pstrTempFolder = pobjMF.GetTempPath(True)
 
         pbolX64Flg = pobjMF.IsX64()
@@ -118,9 +118,9 @@ Partial Public Class MainWin
         InstallPanel.Visible = False
         UnInstallPanel.Visible = False
         InfoPanel.Visible = False
-        MainCode.Control.Move(InstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
-        MainCode.Control.Move(UnInstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
-        MainCode.Control.Move(InfoPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
+        pclsCONTROL.Move(InstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
+        pclsCONTROL.Move(UnInstallPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
+        pclsCONTROL.Move(InfoPanel, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
 
         '***** コマンドライン情報を用意する *****
         strCmdArgs = My.Application.CommandLineArgs
@@ -151,7 +151,7 @@ Partial Public Class MainWin
                 pstrSetupIniFilename = strArgv(1)
 
                 strLine = My.Application.Info.DirectoryPath & "\" & pstrSetupIniFilename
-                If Files2.CheckFile(strLine) = False Then
+                If pclsFiles.CheckFile(strLine) = False Then
                     strMsg = ""
                     strMsg = strMsg & "　指定のインストール情報ファイルが見つかりませんでした。"
                     MsgBox(strMsg, vbCritical, "インストールプログラム")
@@ -180,53 +180,53 @@ Partial Public Class MainWin
                     End If
                 End If
 
-                MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, InstallPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, 120)
+                pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, InstallPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, 120)
                 MessageLabel.BorderStyle = BorderStyle.None
-                MainCode.Control.Move(MessageLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, MainPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
+                pclsCONTROL.Move(MessageLabel, pclsCONTROL.FORMMARGIN / 2, pclsCONTROL.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN, MainPanel.ClientRectangle.Height - pclsCONTROL.FORMMARGIN)
 
                 FolderGB.Text = "インストール先フォルダ(&A):"
-                MainCode.Control.Move(FolderGB, Me.MainPanel.Left, Me.MainPanel.Top + Me.MainPanel.Height + MainCode.Control.FORMMARGIN / 2, Me.MainPanel.Width, -1)
+                pclsCONTROL.Move(FolderGB, Me.MainPanel.Left, Me.MainPanel.Top + Me.MainPanel.Height + pclsCONTROL.FORMMARGIN / 2, Me.MainPanel.Width, -1)
                 FolderKey.Text = "フォルダの変更(&C)"
                 DummyLabel.Text = FolderKey.Text
-                FolderKey.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN * 2
-                MainCode.Control.Move(FolderKey, FolderGB.ClientRectangle.Width - (FolderKey.Width + MainCode.Control.FORMMARGIN / 2), MainCode.Control.FORMMARGIN, -1, MainCode.Control.BUTTONHEIGHT)
+                FolderKey.Width = DummyLabel.Width + pclsCONTROL.FORMMARGIN * 2
+                pclsCONTROL.Move(FolderKey, FolderGB.ClientRectangle.Width - (FolderKey.Width + pclsCONTROL.FORMMARGIN / 2), pclsCONTROL.FORMMARGIN, -1, pclsCONTROL.BUTTONHEIGHT)
 
-                FolderGB.Height = FolderKey.Top + FolderKey.Height + MainCode.Control.FORMMARGIN / 2
-                MainCode.Control.Move(InstallFolder, MainCode.Control.FORMMARGIN / 2, (FolderKey.Height - InstallFolder.Height) / 2 + FolderKey.Top, FolderKey.Left - MainCode.Control.FORMMARGIN, -1)
+                FolderGB.Height = FolderKey.Top + FolderKey.Height + pclsCONTROL.FORMMARGIN / 2
+                pclsCONTROL.Move(InstallFolder, pclsCONTROL.FORMMARGIN / 2, (FolderKey.Height - InstallFolder.Height) / 2 + FolderKey.Top, FolderKey.Left - pclsCONTROL.FORMMARGIN, -1)
 
                 HMPVOptPanel.Visible = False
                 MenuOpt.Text = "スタートメニューに登録する(&M)"
-                MainCode.Control.Move(MenuOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                pclsCONTROL.Move(MenuOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
 
                 StartupOpt.Text = "スタートアップに登録する(&P)"
-                MainCode.Control.Move(StartupOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                pclsCONTROL.Move(StartupOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
 
                 ShortcutOpt.Text = "デスクトップにショートカットアイコンを作成する(&I)"
-                MainCode.Control.Move(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
+                pclsCONTROL.Move(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
 
                 CancelKey.Text = "終了"
                 CancelKey.Enabled = False
 
                 DummyLabel.Text = CancelKey.Text
-                CancelKey.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
-                If CancelKey.Width < MainCode.Control.BUTTONWIDTH Then CancelKey.Width = MainCode.Control.BUTTONWIDTH
-                MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                CancelKey.Width = DummyLabel.Width + pclsCONTROL.FORMMARGIN
+                If CancelKey.Width < pclsCONTROL.BUTTONWIDTH Then CancelKey.Width = pclsCONTROL.BUTTONWIDTH
+                pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
 
                 OkKey.Text = "インストール開始(&S)"
                 OkKey.Enabled = False
 
                 DummyLabel.Text = OkKey.Text
-                OkKey.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
-                If OkKey.Width < MainCode.Control.BUTTONWIDTH Then OkKey.Width = MainCode.Control.BUTTONWIDTH
-                MainCode.Control.Move(OkKey, CancelKey.Left - (OkKey.Width + MainCode.Control.FORMMARGIN / 2), CancelKey.Top, -1, MainCode.Control.BUTTONHEIGHT)
+                OkKey.Width = DummyLabel.Width + pclsCONTROL.FORMMARGIN
+                If OkKey.Width < pclsCONTROL.BUTTONWIDTH Then OkKey.Width = pclsCONTROL.BUTTONWIDTH
+                pclsCONTROL.Move(OkKey, CancelKey.Left - (OkKey.Width + pclsCONTROL.FORMMARGIN / 2), CancelKey.Top, -1, pclsCONTROL.BUTTONHEIGHT)
 
                 ' The form height is set again later, once the final button position is known.
-                Me.Height = OkKey.Top + OkKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
+                Me.Height = OkKey.Top + OkKey.Height + pclsCONTROL.FORMMARGIN + pclsCONTROL.FORMMARGIN / 2 + pclsCONTROL.GetFormTitleHeight()
                 Me.AcceptButton = OkKey
                 Me.CancelButton = CancelKey
                 InstallPanel.Visible = True
-                MainCode.Control.Move(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
-                MainCode.Control.Move(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
+                pclsCONTROL.Move(InfoPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
+                pclsCONTROL.Move(InfoLabel, pclsCONTROL.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN, -1)
                 InfoLabel.Text = "ファイルのコピー中..."
 
                 ' MenuItem(1) is the first entry, because index 0 is never used. An empty first
@@ -294,40 +294,40 @@ Partial Public Class MainWin
                 If MenuOpt.Visible = True Then
                     If StartupOpt.Visible = True Then
                         If ShortcutOpt.Visible = False Then
-                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
                         End If
                     Else
                         If ShortcutOpt.Visible = True Then
-                            MainCode.Control.Move(ShortcutOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            pclsCONTROL.Move(ShortcutOpt, MenuOpt.Left, MenuOpt.Top + MenuOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
+                            pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
                         Else
-                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), MenuOpt.Top + MenuOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), MenuOpt.Top + MenuOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
                         End If
                     End If
                 Else
                     If StartupOpt.Visible = True Then
                         If ShortcutOpt.Visible = True Then
-                            MainCode.Control.Move(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            MainCode.Control.Move(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            pclsCONTROL.Move(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
+                            pclsCONTROL.Move(ShortcutOpt, StartupOpt.Left, StartupOpt.Top + StartupOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
+                            pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
                         Else
-                            MainCode.Control.Move(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            pclsCONTROL.Move(StartupOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
+                            pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), StartupOpt.Top + StartupOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
                         End If
                     Else
                         If ShortcutOpt.Visible = True Then
-                            MainCode.Control.Move(ShortcutOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, -1)
-                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            pclsCONTROL.Move(ShortcutOpt, FolderGB.Left, FolderGB.Top + FolderGB.Height + pclsCONTROL.FORMMARGIN / 2, -1, -1)
+                            pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), ShortcutOpt.Top + ShortcutOpt.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
                         Else
-                            MainCode.Control.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + MainCode.Control.FORMMARGIN), FolderGB.Top + FolderGB.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                            pclsCONTROL.Move(CancelKey, InstallPanel.ClientRectangle.Width - (CancelKey.Width + pclsCONTROL.FORMMARGIN), FolderGB.Top + FolderGB.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
                         End If
                     End If
                 End If
 
-                MainCode.Control.Move(OkKey, CancelKey.Left - (OkKey.Width + MainCode.Control.FORMMARGIN / 2), CancelKey.Top, -1, MainCode.Control.BUTTONHEIGHT)
-                Me.Height = OkKey.Top + OkKey.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
-                MainCode.Control.Move(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
-                MainCode.Control.Move(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
+                pclsCONTROL.Move(OkKey, CancelKey.Left - (OkKey.Width + pclsCONTROL.FORMMARGIN / 2), CancelKey.Top, -1, pclsCONTROL.BUTTONHEIGHT)
+                Me.Height = OkKey.Top + OkKey.Height + pclsCONTROL.FORMMARGIN + pclsCONTROL.FORMMARGIN / 2 + pclsCONTROL.GetFormTitleHeight()
+                pclsCONTROL.Move(InfoPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
+                pclsCONTROL.Move(InfoLabel, pclsCONTROL.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN, -1)
 
                 InstallFolder.Text = ConvMacro(psttSetup.InstallPath)
 
@@ -345,7 +345,7 @@ Partial Public Class MainWin
 
                 If psttSetup.AddinFlg Then
                     If Not CheckHidemaru(0) Then
-                        MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                        pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                         MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                         MessageLabel.Text = "インストールの終了処理を行っています。"
                         InstallFolder.Enabled = False
@@ -359,7 +359,7 @@ Partial Public Class MainWin
                     Select Case psttSetup.AppTitle
                         Case "秀丸アドレス帳シンクロナイザ"
                             If Not CheckRunApp(0, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                                MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                                pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                                 MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                                 MessageLabel.Text = "インストールの終了処理を行っています。"
                                 InstallFolder.Enabled = False
@@ -374,7 +374,7 @@ Partial Public Class MainWin
                     End Select
                 Else
                     If Not CheckRunApp(0, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                        MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                        pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                         MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                         MessageLabel.Text = "インストールの終了処理を行っています。"
                         InstallFolder.Enabled = False
@@ -431,31 +431,31 @@ Partial Public Class MainWin
 
             Case "/uninstall"
                 ''***** インストール情報ファイルからインストール用の情報を取得する *****
-                MainCode.Control.Move(SubPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, 120)
+                pclsCONTROL.Move(SubPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, 120)
                 MessageLabel2.BorderStyle = BorderStyle.None
-                MainCode.Control.Move(MessageLabel2, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, SubPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, SubPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
+                pclsCONTROL.Move(MessageLabel2, pclsCONTROL.FORMMARGIN / 2, pclsCONTROL.FORMMARGIN / 2, SubPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN, SubPanel.ClientRectangle.Height - pclsCONTROL.FORMMARGIN)
                 CancelKey2.Text = "キャンセル"
                 DummyLabel.Text = CancelKey2.Text
-                CancelKey2.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
+                CancelKey2.Width = DummyLabel.Width + pclsCONTROL.FORMMARGIN
 
-                If CancelKey2.Width < MainCode.Control.BUTTONWIDTH Then CancelKey2.Width = MainCode.Control.BUTTONWIDTH
-                MainCode.Control.Move(CancelKey2, Me.ClientRectangle.Width - (CancelKey2.Width + MainCode.Control.FORMMARGIN), SubPanel.Top + SubPanel.Height + MainCode.Control.FORMMARGIN / 2, -1, MainCode.Control.BUTTONHEIGHT)
+                If CancelKey2.Width < pclsCONTROL.BUTTONWIDTH Then CancelKey2.Width = pclsCONTROL.BUTTONWIDTH
+                pclsCONTROL.Move(CancelKey2, Me.ClientRectangle.Width - (CancelKey2.Width + pclsCONTROL.FORMMARGIN), SubPanel.Top + SubPanel.Height + pclsCONTROL.FORMMARGIN / 2, -1, pclsCONTROL.BUTTONHEIGHT)
 
                 OkKey2.Text = "アンインストールの実行(&U)"
                 DummyLabel.Text = OkKey2.Text
-                OkKey2.Width = DummyLabel.Width + MainCode.Control.FORMMARGIN
+                OkKey2.Width = DummyLabel.Width + pclsCONTROL.FORMMARGIN
 
-                If OkKey2.Width < MainCode.Control.BUTTONWIDTH Then OkKey2.Width = MainCode.Control.BUTTONWIDTH
-                MainCode.Control.Move(OkKey2, CancelKey2.Left - (OkKey2.Width + MainCode.Control.FORMMARGIN / 2), CancelKey2.Top, -1, MainCode.Control.BUTTONHEIGHT)
-                Me.Height = OkKey2.Top + OkKey2.Height + MainCode.Control.FORMMARGIN + MainCode.Control.FORMMARGIN / 2 + MainCode.Control.GetFormTitleHeight()
+                If OkKey2.Width < pclsCONTROL.BUTTONWIDTH Then OkKey2.Width = pclsCONTROL.BUTTONWIDTH
+                pclsCONTROL.Move(OkKey2, CancelKey2.Left - (OkKey2.Width + pclsCONTROL.FORMMARGIN / 2), CancelKey2.Top, -1, pclsCONTROL.BUTTONHEIGHT)
+                Me.Height = OkKey2.Top + OkKey2.Height + pclsCONTROL.FORMMARGIN + pclsCONTROL.FORMMARGIN / 2 + pclsCONTROL.GetFormTitleHeight()
                 Me.AcceptButton = OkKey2
                 Me.CancelButton = CancelKey2
 
                 UnInstallPanel.Visible = True
                 InstallPanel.Visible = False
                 InfoPanel.Visible = False
-                MainCode.Control.Move(InfoPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
-                MainCode.Control.Move(InfoLabel, MainCode.Control.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, -1)
+                pclsCONTROL.Move(InfoPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
+                pclsCONTROL.Move(InfoLabel, pclsCONTROL.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN, -1)
                 ReDim psttSetup.Files(1000)
                 ReDim psttSetup.Regs(1000)
                 ReDim psttSetup.RemoveRegs(1000)
@@ -487,7 +487,7 @@ Partial Public Class MainWin
                     pstrORGSetupFilePath = strArgv(2)
                 End If
 
-                If Files2.CheckFile(pstrSetupLogFilename) = False Then
+                If pclsFiles.CheckFile(pstrSetupLogFilename) = False Then
                     strMsg = "　指定のアンインストール情報ファイルが見つかりませんでした。"
                     MsgBox(strMsg, vbCritical, "インストールプログラム")
                     strMsg = "　アンインストール情報を削除しますか？"
@@ -506,7 +506,7 @@ Partial Public Class MainWin
                 ' install always writes its log into the install folder.
                 psttSetup.InstallPath = Mid$(pstrSetupLogFilename, 1, intPos - 1)
 
-                strLine = Files2.TextFileReadAll(pstrSetupLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                strLine = pclsFiles.TextFileReadAll(pstrSetupLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                 If Len(strLine) = 0 Then
                     strMsg = "　指定のアンインストール情報ファイルが読み込めませんでした。"
                     MsgBox(strMsg, vbCritical, "インストールプログラム")
@@ -576,7 +576,7 @@ Partial Public Class MainWin
                     Select Case psttSetup.AppTitle
                         Case "秀丸アドレス帳シンクロナイザ"
                             If Not CheckRunApp(1, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                                MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                                pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                                 MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                                 MessageLabel.Text = "アンインストールの終了処理を行っています。"
                                 InstallFolder.Enabled = False
@@ -591,7 +591,7 @@ Partial Public Class MainWin
                     End Select
                 Else
                     If Not CheckRunApp(1, psttSetup.AppTitle, psttSetup.SetupFilename) Then
-                        MainCode.Control.Move(MainPanel, MainCode.Control.FORMMARGIN, MainCode.Control.FORMMARGIN, Me.ClientRectangle.Width - MainCode.Control.FORMMARGIN * 2, Me.ClientRectangle.Height - MainCode.Control.FORMMARGIN * 2)
+                        pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                         MessageLabel.TextAlign = ContentAlignment.MiddleCenter
                         MessageLabel.Text = "アンインストールの終了処理を行っています。"
                         InstallFolder.Enabled = False
@@ -613,24 +613,24 @@ Partial Public Class MainWin
                 strLogFilename = pobjMF.GetTempPath(True) & "\asmreg.log"
                 ' A result file left from an earlier run is deleted first. The parent process
                 ' waits for this file to appear, so it must not find an old result.
-                If Files2.CheckFile(strLogFilename) Then Files2.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                If pclsFiles.CheckFile(strLogFilename) Then pclsFiles.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
 
                 If strAsmReg = "" Then
                     ' The result file holds one line: TRUE: on success, or FALSE: followed by the
                     ' step that failed. The process ends right after writing it.
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT CCLINE(1)", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT CCLINE(1)", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
-                If Files2.CheckFile(strAsmReg) = False Then
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT ASMFILE", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                If pclsFiles.CheckFile(strAsmReg) = False Then
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT ASMFILE", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
                 On Error Resume Next
                 asm = System.Reflection.Assembly.LoadFile(strAsmReg)
                 If asm Is Nothing Then
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT ASMLOAD", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT ASMLOAD", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
@@ -639,11 +639,11 @@ Partial Public Class MainWin
                 ' register throws, and Resume Next then takes the FALSE:NOT REG branch.
                 If objRegServices.RegisterAssembly(asm,
                    AssemblyRegistrationFlags.SetCodeBase) = False Then
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
-                Files2.TextFileWrite(strLogFilename, "TRUE:", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                pclsFiles.TextFileWrite(strLogFilename, "TRUE:", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                 End
 
             Case "/unasmreg"
@@ -655,31 +655,31 @@ Partial Public Class MainWin
                 strLogFilename = pobjMF.GetTempPath(True) & "\asmreg.log"
                 ' This has the same order and result format as /asmreg, so the same waiting loop
                 ' in the parent serves both.
-                If Files2.CheckFile(strLogFilename) Then Files2.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                If pclsFiles.CheckFile(strLogFilename) Then pclsFiles.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
 
                 If strAsmReg = "" Then
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT CCLINE(1)", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT CCLINE(1)", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
-                If Files2.CheckFile(strAsmReg) = False Then
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT ASMFILE", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                If pclsFiles.CheckFile(strAsmReg) = False Then
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT ASMFILE", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
                 On Error Resume Next
                 asm = System.Reflection.Assembly.LoadFile(strAsmReg)
                 If asm Is Nothing Then
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT ASMLOAD", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT ASMLOAD", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
                 If objRegServices.UnregisterAssembly(asm) = False Then
-                    Files2.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                    pclsFiles.TextFileWrite(strLogFilename, "FALSE:NOT REG", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                     End
                 End If
 
-                Files2.TextFileWrite(strLogFilename, "TRUE:", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                pclsFiles.TextFileWrite(strLogFilename, "TRUE:", True, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                 End
 
             Case "/u"
@@ -700,8 +700,8 @@ Partial Public Class MainWin
                 ' The copy is retried up to 100 times. It stops as soon as the file can be seen in
                 ' the temp folder.
                 For intErrCount = 0 To 99
-                    Files2.CopyFile(pstrMyFilename, pstrRunPath, pstrTempFolder, True)
-                    If Files2.CheckFile(pstrTempFolder & "\" & pstrMyFilename) Then
+                    pclsFiles.CopyFile(pstrMyFilename, pstrRunPath, pstrTempFolder, True)
+                    If pclsFiles.CheckFile(pstrTempFolder & "\" & pstrMyFilename) Then
                         bolRetValue = True
                         Exit For
                     End If
@@ -849,9 +849,9 @@ ErrorHandle:
             strFilename = strRunPath & "\" & psttSetup.Files(intI).Filename
             intRetryCount = 0
             Do
-                If Files2.CheckFile(strFilename) Then
+                If pclsFiles.CheckFile(strFilename) Then
                     pobjMF.FileDelete(strFilename, MyFunction.FILEDELETEMODE.NoMessage)
-                    If Files2.CheckFile(strFilename) Then
+                    If pclsFiles.CheckFile(strFilename) Then
                         My.Application.DoEvents()
                         intRetryCount = intRetryCount + 1
                         If intRetryCount < 3 Then Continue Do
@@ -864,9 +864,9 @@ ErrorHandle:
         strFilename = strRunPath & "\" & pstrSetupIniFilename
         intRetryCount = 0
         Do
-            If Files2.CheckFile(strFilename) Then
+            If pclsFiles.CheckFile(strFilename) Then
                 pobjMF.FileDelete(strFilename, MyFunction.FILEDELETEMODE.NoMessage)
-                If Files2.CheckFile(strFilename) Then
+                If pclsFiles.CheckFile(strFilename) Then
                     My.Application.DoEvents()
                     intRetryCount = intRetryCount + 1
                     If intRetryCount < 3 Then Continue Do
@@ -895,8 +895,8 @@ ErrorHandle:
 
                 Exit Sub
             Case 2
-                If Files2.CheckFile(pstrSetupLogFilename) = False Then Exit Sub
-                strLogInfo = Files2.TextFileReadAll(pstrSetupLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                If pclsFiles.CheckFile(pstrSetupLogFilename) = False Then Exit Sub
+                strLogInfo = pclsFiles.TextFileReadAll(pstrSetupLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                 If Len(strLogInfo) = 0 Then Exit Sub
 
                 Dim strArgv() As String = Split(strLogInfo, vbCrLf)
@@ -915,24 +915,24 @@ ErrorHandle:
                             Case "MKDIR"
                                 Dim strFileList As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
                                 strFileList = My.Computer.FileSystem.GetFiles(strTmpArgv(1))
-                                If strFileList.Count = 0 And Files2.GetFileCount(strTmpArgv(1), FileSystemHelper.FileCountMode.FolderOnly) = 0 Then Files2.DeleteFolder(strTmpArgv(1))
+                                If strFileList.Count = 0 And pclsFiles.GetFileCount(strTmpArgv(1), FileSystemHelper.FileCountMode.FolderOnly) = 0 Then pclsFiles.DeleteFolder(strTmpArgv(1))
                             Case "MAKESICON"
-                                Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage)
+                                pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage)
                             Case "COPYFILE"
                                 For intI = 0 To 9
-                                    If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then Exit For
+                                    If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then Exit For
                                     My.Application.DoEvents()
                                 Next
                             Case "OVERWRITE"
                                 For intI = 0 To 9
-                                    If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then Exit For
+                                    If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then Exit For
                                     My.Application.DoEvents()
                                 Next
                             Case "COPYCANCEL"
                             Case "BACKUPFILE"
-                                If Files2.CheckFile(strTmpArgv(1)) Then
+                                If pclsFiles.CheckFile(strTmpArgv(1)) Then
                                     For intI = 0 To 9
-                                        If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then
+                                        If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) Then
                                             Exit For
                                         End If
                                         My.Application.DoEvents()
@@ -940,17 +940,17 @@ ErrorHandle:
                                 End If
                                 ' The logged backup beside the file is then renamed back to its name.
                                 Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
-                                Files2.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
+                                pclsFiles.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
                             ' During rollback, REGASM lines are undone by starting this installer
                             ' with /unasmreg. When pbolX64Flg is set, the _x86 executable is run
                             ' the same way.
                             Case "REGASM"
                                 Dim strAsmReg As String = pstrSetupPath & "\" & pstrMyFilename
-                                If Files2.CheckFile(strAsmReg) Then
+                                If pclsFiles.CheckFile(strAsmReg) Then
                                     pobjMF.ShellEx(strAsmReg, " /unasmreg """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSNormal, True, 0)
                                     For intI = 0 To 9
-                                        If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then
-                                            Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                                        If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then
+                                            pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                             Exit For
                                         End If
                                         My.Application.DoEvents()
@@ -959,11 +959,11 @@ ErrorHandle:
 
                                 If pbolX64Flg Then
                                     strAsmReg = pstrSetupPath & "\" & My.Application.Info.AssemblyName & "_x86.exe"
-                                    If Files2.CheckFile(strAsmReg) Then
+                                    If pclsFiles.CheckFile(strAsmReg) Then
                                         pobjMF.ShellEx(strAsmReg, " /unasmreg """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSNormal, True, 0)
                                         For intI = 0 To 9
-                                            If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then
-                                                Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                                            If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then
+                                                pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                                 Exit For
                                             End If
                                             My.Application.DoEvents()
@@ -978,10 +978,10 @@ ErrorHandle:
 
                 ' After the rollback, the log, the installer copy and the helper executables in
                 ' the install folder are deleted.
-                Files2.DeleteFile(pstrSetupLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
-                Files2.DeleteFile(pstrSetupPath & "\" & pstrMyFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
-                Files2.DeleteFile(pstrSetupPath & "\asmreg.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
-                Files2.DeleteFile(pstrSetupPath & "\asmreg32.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                pclsFiles.DeleteFile(pstrSetupLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                pclsFiles.DeleteFile(pstrSetupPath & "\" & pstrMyFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                pclsFiles.DeleteFile(pstrSetupPath & "\asmreg.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                pclsFiles.DeleteFile(pstrSetupPath & "\asmreg32.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
 
         End Select
     End Sub
@@ -1233,7 +1233,7 @@ ErrorHandle:
             If psttSetup.Files(intI).Filename = "" Then Exit For
 
             strFilename = psttSetup.Files(intI).Filename
-            If Files2.CheckFile(pstrRunPath & "\" & strFilename) = False Then
+            If pclsFiles.CheckFile(pstrRunPath & "\" & strFilename) = False Then
                 strMsg = ""
                 strMsg = strMsg & "　インストールファイルの" & vbCrLf & vbCrLf
                 strMsg = strMsg & strFilename & vbCrLf & vbCrLf
@@ -1250,7 +1250,7 @@ ErrorHandle:
         ' the uninstaller.
         pintAllFileSize = pintAllFileSize + FileLen(pstrRunPath & "\" & pstrMyFilename)
 
-        Dim intFreeByte As Integer = Files2.GetDriveFreeSpace(pstrSetupPath)
+        Dim intFreeByte As Integer = pclsFiles.GetDriveFreeSpace(pstrSetupPath)
 
         ' The total size is converted to mebibytes and given 50% headroom before it is compared
         ' with the drive's free-space figure. For example, 20,971,520 bytes gives 20, which needs
@@ -1275,7 +1275,7 @@ ErrorHandle:
                 pstrSetupLogFilename = pstrSetupPath & "\" & pstrLogHead & intI & ".log"
             End If
 
-            If Files2.CheckFile(pstrSetupLogFilename) = False Then
+            If pclsFiles.CheckFile(pstrSetupLogFilename) = False Then
                 Exit Do
             End If
             intI = intI + 1
@@ -1466,7 +1466,7 @@ ErrorHandle:
                     ' with /s keeps that argument after reinstall.
                     If psttSetup.AppTitle = "秀丸アドレス帳シンクロナイザ" Then
                         strStartupLink = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.Startup, True) & "\" & strStartUpTitle & ".lnk"
-                        If Files2.CheckFile(strStartupLink) Then
+                        If pclsFiles.CheckFile(strStartupLink) Then
                             With CreateObject("WScript.Shell")
                                 With .CreateShortcut(strStartupLink)
                                     If .Arguments = "/s" Then strStartUpCLine = "/s"
@@ -1474,7 +1474,7 @@ ErrorHandle:
                             End With
                         End If
 
-                        If Files2.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.CURRENTUSERS_STARTUP, "", strStartUpTitle, strStartUpTarget, strStartUpCLine, strStartUpIconFile, True, strLine) = False Then
+                        If pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.CURRENTUSERS_STARTUP, "", strStartUpTitle, strStartUpTarget, strStartUpCLine, strStartUpIconFile, True, strLine) = False Then
                             strMsg = ""
                             strMsg = strMsg & "　スタートアップメニューへの登録に失敗しました。" & vbCrLf
                             MsgBox(strMsg, MsgBoxStyle.Information, Me.Text)
@@ -1483,7 +1483,7 @@ ErrorHandle:
                             InfoLog(strLogInfo2)
                         End If
                     Else
-                        If Files2.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.CURRENTUSERS_STARTUP, "", strStartUpTitle, strStartUpTarget, strStartUpCLine, strStartUpIconFile, True, strLine) = False Then
+                        If pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.CURRENTUSERS_STARTUP, "", strStartUpTitle, strStartUpTarget, strStartUpCLine, strStartUpIconFile, True, strLine) = False Then
                             strMsg = ""
                             strMsg = strMsg & "　スタートアップメニューへの登録に失敗しました。" & vbCrLf
                             MsgBox(strMsg, MsgBoxStyle.Information, Me.Text)
@@ -1501,7 +1501,7 @@ ErrorHandle:
                     strStartUpTitle = strArgv(0)
                     strStartupLink = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.Startup, True) & "\" & strStartUpTitle & ".lnk"
 
-                    If Files2.CheckFile(strStartupLink) Then Files2.DeleteFile(strStartupLink, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                    If pclsFiles.CheckFile(strStartupLink) Then pclsFiles.DeleteFile(strStartupLink, FileSystemHelper.FILEDELETEMODE.NoMessage)
                 End If
             End If
 
@@ -1528,7 +1528,7 @@ ErrorHandle:
                         With psttSetup.MenuItem(intI)
                             If .Title = "" Then Exit For
                             strLine = ""
-                            If Files2.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.ALLUSERS_PROGRAMS, strMakeMenu, .Title, ConvMacro(.AppPath), ConvMacro(.CLine), ConvMacro(.IconInfo), True, strLine) Then
+                            If pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.ALLUSERS_PROGRAMS, strMakeMenu, .Title, ConvMacro(.AppPath), ConvMacro(.CLine), ConvMacro(.IconInfo), True, strLine) Then
                                 strLogInfo2 = "MAKESICON," & strLine
                                 strMenuInfo = strMenuInfo & strLogInfo2 & vbCrLf
                             End If
@@ -1567,7 +1567,7 @@ ErrorHandle:
                     ' ShortcutInfo needs at least four comma-separated fields: title, target,
                     ' arguments and icon. With fewer, reading strArgv(3) raises, and ErrorHandle
                     ' rolls the install back.
-                    If Files2.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.ALLUSERS_DESKTOP, "", strArgv(0), ConvMacro(strArgv(1)), ConvMacro(strArgv(2)), ConvMacro(strArgv(3)), True, strLine) Then
+                    If pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.ALLUSERS_DESKTOP, "", strArgv(0), ConvMacro(strArgv(1)), ConvMacro(strArgv(2)), ConvMacro(strArgv(3)), True, strLine) Then
                         strLogInfo2 = "MAKESICON," & strLine
                         InfoLog(strLogInfo2)
                     End If
@@ -1588,7 +1588,7 @@ ErrorHandle:
 
             Dim strDispayName As String = ""
 
-            Dim strVersion As String = Files2.GetFileVersion(pstrSetupPath & "\" & psttSetup.SetupFilename)
+            Dim strVersion As String = pclsFiles.GetFileVersion(pstrSetupPath & "\" & psttSetup.SetupFilename)
             Dim strVersionMajor As String = ""
             Dim strVersionMinor As String = ""
             If strVersion <> "" Then
@@ -1659,7 +1659,7 @@ ErrorHandle:
             InfoLog(strLogInfo2)
 
             Dim strSysFolder As String = pobjMF.GetSystemFolder()
-            Dim strLogFilename As String = Files2.GetFileInfo(pstrSetupLogFilename, FileSystemHelper.FileInfoItem.Name)
+            Dim strLogFilename As String = pclsFiles.GetFileInfo(pstrSetupLogFilename, FileSystemHelper.FileInfoItem.Name)
             If psttSetup.AddinFlg = True Then
                 ' An example of the stored command: C:\Tools\setup.exe /u /h "C:\Tools\setup.log".
                 ' Add-in products carry /h, which the uninstall uses to set AddinFlg.
@@ -1689,16 +1689,16 @@ ErrorHandle:
 
                 ' The log just written for this install is skipped, so it is never deleted here.
                 If LCase(strLogFilename) <> LCase(pstrSetupLogFilename) Then
-                    If Files2.CheckFile(strLogFilename) Then
+                    If pclsFiles.CheckFile(strLogFilename) Then
                         strTempLogText = ""
-                        strTempLogText = Files2.TextFileReadAll(strLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                        strTempLogText = pclsFiles.TextFileReadAll(strLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                         ' Another log in the same folder that contains the same APPTITLE line
                         ' belongs to an earlier install of this product, so it is deleted. This
                         ' leaves one log per product and folder. If that old log mentions the
                         ' all-users 秀丸リマインダ startup link, the link is deleted too.
                         If InStr(1, strTempLogText, strLogInfo2) <> 0 Then
-                            If InStr(1, strTempLogText, strStartupLogFile, CompareMethod.Text) <> 0 Then Files2.DeleteFile(strStartupLogFile, FileSystemHelper.FILEDELETEMODE.NoMessage)
-                            Files2.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                            If InStr(1, strTempLogText, strStartupLogFile, CompareMethod.Text) <> 0 Then pclsFiles.DeleteFile(strStartupLogFile, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                            pclsFiles.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
                         End If
                     End If
                 End If
@@ -1716,11 +1716,11 @@ ErrorHandle:
                 End If
 
                 If LCase(strLogFilename) <> LCase(pstrSetupLogFilename) Then
-                    If Files2.CheckFile(strLogFilename) Then
+                    If pclsFiles.CheckFile(strLogFilename) Then
                         strTempLogText = ""
-                        strTempLogText = Files2.TextFileReadAll(strLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                        strTempLogText = pclsFiles.TextFileReadAll(strLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
                         If InStr(1, strTempLogText, strLogInfo2) <> 0 Then
-                            Files2.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                            pclsFiles.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
                         End If
                     End If
                 End If
@@ -1796,7 +1796,7 @@ ErrorHandle:
     End Sub
 
     Private Sub MainPanel_Resize(sender As Object, e As EventArgs) Handles MainPanel.Resize
-        MainCode.Control.Move(MessageLabel, MainCode.Control.FORMMARGIN / 2, MainCode.Control.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - MainCode.Control.FORMMARGIN, MainPanel.ClientRectangle.Height - MainCode.Control.FORMMARGIN)
+        pclsCONTROL.Move(MessageLabel, pclsCONTROL.FORMMARGIN / 2, pclsCONTROL.FORMMARGIN / 2, MainPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN, MainPanel.ClientRectangle.Height - pclsCONTROL.FORMMARGIN)
     End Sub
 
     Private Sub CancelKey_Click(sender As Object, e As EventArgs) Handles CancelKey.Click
@@ -1878,11 +1878,11 @@ ErrorHandle:
 
         ' A missing, empty or single-line log ends the click without any message. Load has already
         ' offered to remove the uninstall entry in those cases.
-        If Files2.CheckFile(pstrSetupLogFilename) = False Then
+        If pclsFiles.CheckFile(pstrSetupLogFilename) = False Then
             Exit Sub
         End If
 
-        strLine = Files2.TextFileReadAll(pstrSetupLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+        strLine = pclsFiles.TextFileReadAll(pstrSetupLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
         If Len(strLine) = 0 Then
             Exit Sub
         End If
@@ -1917,8 +1917,8 @@ ErrorHandle:
                         Do
                             ' A folder logged with MKDIR is removed only when it is empty. The
                             ' check is made up to 10 times, with DoEvents between tries.
-                            If Files2.GetFileCount(strTmpArgv(1), FileSystemHelper.FileCountMode.All) = 0 Then
-                                If Files2.DeleteFolder(strTmpArgv(1)) = True Then
+                            If pclsFiles.GetFileCount(strTmpArgv(1), FileSystemHelper.FileCountMode.All) = 0 Then
+                                If pclsFiles.DeleteFolder(strTmpArgv(1)) = True Then
                                     intErrCount = 0
                                     Exit Do
                                 End If
@@ -1937,7 +1937,7 @@ ErrorHandle:
                         intErrCount = 0
                         bolCreated = False
                         Do
-                            If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                            If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                 bolCreated = True
                                 Exit Do
                             End If
@@ -1960,14 +1960,14 @@ ErrorHandle:
                         intErrCount = 0
                         bolCreated = False
                         Dim strFilename As String
-                        strFilename = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
+                        strFilename = pclsFiles.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
 
                         ' A path containing sk.lib.dll is deleted only when IsDeleteSKLIB allows
                         ' it. Every other logged file is deleted outright. IndexOf here is
                         ' case-sensitive, so the name must match in lower case.
                         If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                             Do
-                                If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                                If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                     bolCreated = True
                                     Exit Do
                                 End If
@@ -1983,7 +1983,7 @@ ErrorHandle:
                         Else
                             If IsDeleteSKLIB(strTmpArgv(1)) Then
                                 Do
-                                    If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                                    If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                         bolCreated = True
                                         Exit Do
                                     End If
@@ -2013,10 +2013,10 @@ ErrorHandle:
                         intErrCount = 0
                         bolCreated = False
                         Dim strFilename As String
-                        strFilename = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
+                        strFilename = pclsFiles.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
                         If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                             Do
-                                If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                                If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                     bolCreated = True
                                     Exit Do
                                 End If
@@ -2027,7 +2027,7 @@ ErrorHandle:
                         Else
                             If IsDeleteSKLIB(strTmpArgv(1)) Then
                                 Do
-                                    If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                                    If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                         bolCreated = True
                                         Exit Do
                                     End If
@@ -2048,11 +2048,11 @@ ErrorHandle:
                         intErrCount = 0
                         bolCreated = False
                         Dim strFilename As String
-                        strFilename = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
+                        strFilename = pclsFiles.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
 
                         If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                             Do
-                                If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                                If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                     bolCreated = True
                                     Exit Do
                                 End If
@@ -2063,7 +2063,7 @@ ErrorHandle:
                         Else
                             If IsDeleteSKLIB(strTmpArgv(1)) Then
                                 Do
-                                    If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                                    If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                         bolCreated = True
                                         Exit Do
                                     End If
@@ -2081,17 +2081,17 @@ ErrorHandle:
                         Dim bolRestore As Boolean = False
                         Dim strFilename As String
 
-                        strFilename = Files2.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
+                        strFilename = pclsFiles.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
 
                         ' If the copied file is still present, it is deleted (up to 10 tries) and
                         ' the logged backup beside it is then renamed back to the file's name. If
                         ' it is absent, only the Rename runs. A failed Rename is reported.
-                        If Files2.CheckFile(strTmpArgv(1)) Then
+                        If pclsFiles.CheckFile(strTmpArgv(1)) Then
                             Do
-                                If Files2.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
+                                If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
                                     bolCreated = True
                                     Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
-                                    bolRestore = Files2.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
+                                    bolRestore = pclsFiles.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
                                     Exit Do
                                 End If
                                 My.Application.DoEvents()
@@ -2110,7 +2110,7 @@ ErrorHandle:
                             End If
                         Else
                             Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
-                            bolRestore = Files2.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
+                            bolRestore = pclsFiles.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
 
                             If bolRestore = False Then
                                 strCreatedFilename = strCreatedFilename & "・" & "インストール時にバックアップしたファイル「" & strTmpArgv(2) & "」"
@@ -2141,17 +2141,17 @@ ErrorHandle:
 
                     Case "REGASM"
                         Dim strAsmReg As String = psttSetup.InstallPath & "\" & pstrMyFilename
-                        If Files2.CheckFile(strAsmReg) Then
+                        If pclsFiles.CheckFile(strAsmReg) Then
                             ' The old result file is removed before launching, so the wait below
                             ' sees only the result of this call. The wait is at most 10 DoEvents
                             ' passes and has no time limit of its own.
-                            If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                            If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                             If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                                 pobjMF.ShellEx(strAsmReg, " /unasmreg """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSNormal, True, 0)
                                 intErrCount = 0
                                 Do
-                                    If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then
-                                        Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                                    If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then
+                                        pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                         Exit Do
                                     End If
                                     My.Application.DoEvents()
@@ -2162,8 +2162,8 @@ ErrorHandle:
                                     pobjMF.ShellEx(strAsmReg, " /unasmreg """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSNormal, True, 0)
                                     intErrCount = 0
                                     Do
-                                        If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then
-                                            Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                                        If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then
+                                            pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                             Exit Do
                                         End If
                                         My.Application.DoEvents()
@@ -2177,14 +2177,14 @@ ErrorHandle:
                         ' executable beside the installer, when that file exists.
                         If pbolX64Flg Then
                             strAsmReg = psttSetup.InstallPath & "\" & pstrMyFilename.Substring(0, pstrMyFilename.Length - 4) & "_x86.exe"
-                            If Files2.CheckFile(strAsmReg) Then
-                                If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                            If pclsFiles.CheckFile(strAsmReg) Then
+                                If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                 If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                                     pobjMF.ShellEx(strAsmReg, " /unasmreg """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSNormal, True, 0)
                                     intErrCount = 0
                                     Do
-                                        If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then
-                                            Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                                        If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then
+                                            pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                             Exit Do
                                         End If
                                         My.Application.DoEvents()
@@ -2195,8 +2195,8 @@ ErrorHandle:
                                         pobjMF.ShellEx(strAsmReg, " /unasmreg """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSNormal, True, 0)
                                         intErrCount = 0
                                         Do
-                                            If Files2.CheckFile(pstrTempFolder & "\asmreg.log") Then
-                                                Files2.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
+                                            If pclsFiles.CheckFile(pstrTempFolder & "\asmreg.log") Then
+                                                pclsFiles.DeleteFile(pstrTempFolder & "\asmreg.log", FileSystemHelper.FILEDELETEMODE.NoMessage)
                                                 Exit Do
                                             End If
                                             My.Application.DoEvents()
@@ -2222,7 +2222,7 @@ ErrorHandle:
                         strWow32Folder = strResult & "\SysWOW64"
                         strRegSvr = strWow32Folder & "\regsvr32.exe"
 
-                        If Files2.CheckFile(strRegSvr) Then pobjMF.ShellEx(strRegSvr, " /u /s """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSHidden, True, 0)
+                        If pclsFiles.CheckFile(strRegSvr) Then pobjMF.ShellEx(strRegSvr, " /u /s """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSHidden, True, 0)
                 End Select
             End If
         Next
@@ -2235,7 +2235,7 @@ ErrorHandle:
             Case "秀丸アドレス帳シンクロナイザ"
                 Dim strStartupLink As String = ""
                 strStartupLink = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.Startup, True) & "\" & psttSetup.AppTitle & ".lnk"
-                If Files2.CheckFile(strStartupLink) Then Files2.DeleteFile(strStartupLink, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                If pclsFiles.CheckFile(strStartupLink) Then pclsFiles.DeleteFile(strStartupLink, FileSystemHelper.FILEDELETEMODE.NoMessage)
             Case Else
         End Select
 
@@ -2243,23 +2243,23 @@ ErrorHandle:
         ' The uninstall entry, log, helper executables, the installed uninstaller and the original
         ' setup path are removed only after the main file has gone.
         If pbolUninstallFlg Then
-            Files2.DeleteFile(pstrSetupLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
-            Files2.DeleteFile(strRunPath, FileSystemHelper.FILEDELETEMODE.NoMessage)
-            Files2.DeleteFile(pstrRunPath & "\asmreg.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
-            Files2.DeleteFile(psttSetup.InstallPath & "\asmreg.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
-            Files2.DeleteFile(pstrRunPath & "\asmreg32.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
-            Files2.DeleteFile(psttSetup.InstallPath & "\asmreg32.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
-            Files2.DeleteFile(psttSetup.InstallPath & "\" & pstrMyFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
-            Files2.DeleteFile(pstrORGSetupFilePath, FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(pstrSetupLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(strRunPath, FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(pstrRunPath & "\asmreg.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(psttSetup.InstallPath & "\asmreg.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(pstrRunPath & "\asmreg32.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(psttSetup.InstallPath & "\asmreg32.exe", FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(psttSetup.InstallPath & "\" & pstrMyFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
+            pclsFiles.DeleteFile(pstrORGSetupFilePath, FileSystemHelper.FILEDELETEMODE.NoMessage)
             DeleteUninstallReg()
             ' The install folder is removed only when nothing is left in it. Leftover user files
             ' keep it in place.
-            If Files2.GetFileCount(psttSetup.InstallPath, FileSystemHelper.FileCountMode.All) = 0 Then
-                Files2.DeleteFolder(psttSetup.InstallPath)
+            If pclsFiles.GetFileCount(psttSetup.InstallPath, FileSystemHelper.FileCountMode.All) = 0 Then
+                pclsFiles.DeleteFolder(psttSetup.InstallPath)
             End If
             ' This executable is still running, so it is queued for deletion at the next restart
             ' instead of being deleted now.
-            Files2.DeleteFileForReboot(pobjMF.GetMyFileInfo(MyFunction.GMFI.gmfiFileName))
+            pclsFiles.DeleteFileForReboot(pobjMF.GetMyFileInfo(MyFunction.GMFI.gmfiFileName))
         End If
 
         Me.Enabled = True

@@ -361,7 +361,7 @@ Partial Module MainCode
                                 .VB6InstallPath = Mid$(struninstallString, 1, lngi - 1)
                                 ' The old folder is reused only if the add-on DLL is still there;
                                 ' otherwise the default folder is used.
-                                If Files2.CheckFile(.VB6InstallPath & "\hmpv.dll") Then
+                                If pclsFiles.CheckFile(.VB6InstallPath & "\hmpv.dll") Then
                                     .VB6InstallFlg = True
                                     .VB6UninstallCmd = str
                                     .InstallPath = .VB6InstallPath
@@ -422,7 +422,7 @@ Partial Module MainCode
                                 End If
                                 lngi = InStrRev(struninstallString, "\")
                                 .VB6InstallPath = Mid$(struninstallString, 1, lngi - 1)
-                                If Files2.CheckFile(.VB6InstallPath & "\hmnetex.dll") Then
+                                If pclsFiles.CheckFile(.VB6InstallPath & "\hmnetex.dll") Then
                                     .VB6InstallFlg = True
                                     .VB6UninstallCmd = str
                                     .InstallPath = .VB6InstallPath
