@@ -117,13 +117,13 @@ Partial Module MainCode
                     '//秀丸パスを取得
                     '//MFのRegTopKeyはデフォルトでHKEY_CURRENT_USERなので注意
                     pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_LOCAL_MACHINE
-                    pobjMF.RegSeciton = REGSECTION_HIDEMARUPATH
-                    strMacroText = pobjMF.RegistoryGet(REGKEY_UNINSTALLSTRING, "")
+                    pobjMF.RegSection = REGSECTION_HIDEMARUPATH
+                    strMacroText = pobjMF.RegistryGet(REGKEY_UNINSTALLSTRING, "")
                     '//64ビット　ｗｏｗの場合のID
                     If strMacroText = "" Then
                         ' Second try uses the 32-bit registry view on 64-bit Windows.
-                        pobjMF.RegSeciton = "SOFTWARE\WOW6432Node\Microsoft\Windows\CurrentVersion\Uninstall\Hidemaru"
-                        strMacroText = pobjMF.RegistoryGet(REGKEY_UNINSTALLSTRING, "")
+                        pobjMF.RegSection = "SOFTWARE\WOW6432Node\Microsoft\Windows\CurrentVersion\Uninstall\Hidemaru"
+                        strMacroText = pobjMF.RegistryGet(REGKEY_UNINSTALLSTRING, "")
                     End If
                     strValue = ""
                     If strMacroText <> "" Then
@@ -142,8 +142,8 @@ Partial Module MainCode
                     ' TuruKameDir, then Program Files\AppKey.
                     If strValue = "" Then
                         pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_CURRENT_USER
-                        pobjMF.RegSeciton = REGSECTION_HIDEMARUMAILCONFIG
-                        strMacroText = pobjMF.RegistoryGet(REGKEY_TURUKAMEDIR, "")
+                        pobjMF.RegSection = REGSECTION_HIDEMARUMAILCONFIG
+                        strMacroText = pobjMF.RegistryGet(REGKEY_TURUKAMEDIR, "")
                         strValue = ""
                         If strMacroText <> "" Then
                             ' A trailing backslash is removed, so the result joins with "\" the
@@ -167,8 +167,8 @@ Partial Module MainCode
                     '//秀丸メールパスを取得
                     '//MFのRegTopKeyはデフォルトでHKEY_CURRENT_USERなので注意
                     pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_CURRENT_USER
-                    pobjMF.RegSeciton = REGSECTION_HIDEMARUMAILCONFIG
-                    strMacroText = pobjMF.RegistoryGet(REGKEY_TURUKAMEDIR, "")
+                    pobjMF.RegSection = REGSECTION_HIDEMARUMAILCONFIG
+                    strMacroText = pobjMF.RegistryGet(REGKEY_TURUKAMEDIR, "")
                     strValue = ""
                     If strMacroText <> "" Then
                         strValue = strMacroText
@@ -177,8 +177,8 @@ Partial Module MainCode
                         End If
                     Else
                         pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_LOCAL_MACHINE
-                        pobjMF.RegSeciton = REGSECTION_HIDEMARUPATH
-                        strMacroText = pobjMF.RegistoryGet(REGKEY_UNINSTALLSTRING, "")
+                        pobjMF.RegSection = REGSECTION_HIDEMARUPATH
+                        strMacroText = pobjMF.RegistryGet(REGKEY_UNINSTALLSTRING, "")
                         strValue = ""
                         If strMacroText <> "" Then
                             lngOffset = InStr(1, strMacroText, "\hmsetup.exe", CompareMethod.Text)
@@ -202,14 +202,14 @@ Partial Module MainCode
                     '//秀丸マクロパスがない場合、秀丸パスより取得する
                     strValue = ""
                     pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_CURRENT_USER
-                    pobjMF.RegSeciton = REGSECTION_HIDEMARU_ENV
-                    strMacroText = pobjMF.RegistoryGet(REGKEY_MACROPATH, "")
+                    pobjMF.RegSection = REGSECTION_HIDEMARU_ENV
+                    strMacroText = pobjMF.RegistryGet(REGKEY_MACROPATH, "")
                     If strMacroText <> "" Then
                         strValue = strMacroText
                     Else
                         pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_LOCAL_MACHINE
-                        pobjMF.RegSeciton = REGSECTION_HIDEMARUPATH
-                        strMacroText = pobjMF.RegistoryGet(REGKEY_UNINSTALLSTRING, "")
+                        pobjMF.RegSection = REGSECTION_HIDEMARUPATH
+                        strMacroText = pobjMF.RegistryGet(REGKEY_UNINSTALLSTRING, "")
                         strValue = ""
                         If strMacroText <> "" Then
                             lngOffset = InStr(1, strMacroText, "\hmsetup.exe", CompareMethod.Text)

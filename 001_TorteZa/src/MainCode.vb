@@ -9,7 +9,7 @@ Partial Module MainCode
     Declare Function FindWindow Lib "user32.dll" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpClassName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpWindowName As String) As Integer
     Declare Function GetClassName Lib "user32" Alias "GetClassNameA" (ByVal hwnd As Integer, ByVal lpClassName As String, ByVal nMaxCount As Integer) As Integer
     Declare Function SendMessageTimeout Lib "user32" Alias "SendMessageTimeoutA" (ByVal hwnd As Integer, ByVal msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer, ByVal fuFlags As Integer, ByVal uTimeout As Integer, ByVal lpdwResult As Integer) As Integer
-    Declare Function GetLastActivePopup Lib "user32" (ByVal hwndOwnder As Integer) As Integer
+    Declare Function GetLastActivePopup Lib "user32" (ByVal hwndOwner As Integer) As Integer
     Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As Integer, ByVal lpString As String, ByVal cch As Integer) As Integer
     Declare Function IsWindow Lib "user32" (ByVal hwnd As Integer) As Integer
     Declare Function PostMessage Lib "user32" Alias "PostMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
@@ -76,12 +76,12 @@ Partial Module MainCode
     '起動時レジストリから取得した秀丸のインストールディレクトリ
     '-----------------------------------------------------------
     Public pstrHidemaruPath As String
-    Public pstrHidemaruMailPAth As String
+    Public pstrHidemaruMailPath As String
     Public pstrSetupIniFilename As String
     Public pstrSetupLogFilename As String
     Public pintAllFileSize As Integer
     Public pbolCopyResult As Boolean
-    Public pbolOverWirteFlg As Boolean
+    Public pbolOverWriteFlg As Boolean
     Public pintOverWriteResult As Integer 'OverWrite Choice
     Public pbolUninstallFlg As Boolean
 

@@ -1346,17 +1346,17 @@ ErrorHandle:
                         If "\" = Microsoft.VisualBasic.Left(.RegSection, 1) Then
                             .RegSection = Mid(.RegSection, 2)
                         End If
-                        pobjMF.RegSeciton = .RegSection
+                        pobjMF.RegSection = .RegSection
 
                         Select Case .RegType
                             Case "REG_DWORD"
-                                intRegValueNum = pobjMF.RegistoryGet(.RegKey, 0)
+                                intRegValueNum = pobjMF.RegistryGet(.RegKey, 0)
                                 intI2 = Val(.RegValue)
                                 If intI2 <> intRegValueNum Then
                                     bolChangeFlg = True
                                 End If
                             Case "REG_SZ"
-                                strValue = pobjMF.RegistoryGet(.RegKey, "")
+                                strValue = pobjMF.RegistryGet(.RegKey, "")
                                 strRegValue = .RegValue
                                 If strRegValue <> strValue Then
                                     bolChangeFlg = True
@@ -1377,7 +1377,7 @@ ErrorHandle:
                                     strMsg = ""
                                     Select Case .RegType
                                         Case "REG_DWORD"
-                                            If pobjMF.RegistorySave(.RegKey, intI2) Then
+                                            If pobjMF.RegistrySave(.RegKey, intI2) Then
                                                 ' The log keeps the value from before the change,
                                                 ' not the new one; the uninstall does not replay REG
                                                 ' lines.
@@ -1389,7 +1389,7 @@ ErrorHandle:
                                             End If
 
                                         Case "REG_SZ"
-                                            If pobjMF.RegistorySave(.RegKey, strRegValue) Then
+                                            If pobjMF.RegistrySave(.RegKey, strRegValue) Then
                                                 strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & strValue
                                                 InfoLog(strLogInfo2)
                                                 strMsg = strMsg & "　レジストリの変更を行いました。" & vbCrLf
@@ -1409,13 +1409,13 @@ ErrorHandle:
                                 strMsg = ""
                                 Select Case .RegType
                                     Case "REG_DWORD"
-                                        If pobjMF.RegistorySave(.RegKey, intI2) Then
+                                        If pobjMF.RegistrySave(.RegKey, intI2) Then
                                             strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & intRegValueNum
                                             InfoLog(strLogInfo2)
                                         End If
 
                                     Case "REG_SZ"
-                                        If pobjMF.RegistorySave(.RegKey, strRegValue) Then
+                                        If pobjMF.RegistrySave(.RegKey, strRegValue) Then
                                             strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & strValue
                                             InfoLog(strLogInfo2)
                                         End If
@@ -1584,7 +1584,7 @@ ErrorHandle:
             If intI Then strKey = Strings.Left(strKey, intI - 1)
 
             pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_LOCAL_MACHINE
-            pobjMF.RegSeciton = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & strKey
+            pobjMF.RegSection = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & strKey
 
             Dim strDispayName As String = ""
 
@@ -1638,19 +1638,19 @@ ErrorHandle:
 
             strDispayName = psttSetup.AppTitle & " (" & strVersion & ")"
 
-            pobjMF.RegistorySave("DisplayName", strDispayName)
-            pobjMF.RegistorySave("InstallLocation", pstrSetupPath)
-            pobjMF.RegistorySave("Publisher", psttSetup.PublisherName)
-            pobjMF.RegistorySave("DisplayVersion", strVersion)
-            pobjMF.RegistorySave("VersionMajor", strVersionMajor)
-            pobjMF.RegistorySave("VersionMinor", strVersionMinor)
-            pobjMF.RegistorySave("MajorVersion", strVersionMajor)
-            pobjMF.RegistorySave("MinorVersion", strVersionMinor)
+            pobjMF.RegistrySave("DisplayName", strDispayName)
+            pobjMF.RegistrySave("InstallLocation", pstrSetupPath)
+            pobjMF.RegistrySave("Publisher", psttSetup.PublisherName)
+            pobjMF.RegistrySave("DisplayVersion", strVersion)
+            pobjMF.RegistrySave("VersionMajor", strVersionMajor)
+            pobjMF.RegistrySave("VersionMinor", strVersionMinor)
+            pobjMF.RegistrySave("MajorVersion", strVersionMajor)
+            pobjMF.RegistrySave("MinorVersion", strVersionMinor)
 
             ' These three values are read back by the next install to preset the check boxes.
-            If StartupOpt.CheckState = CheckState.Checked Then pobjMF.RegistorySave("StartupOpt", 1) Else pobjMF.RegistorySave("StartupOpt", 0)
-            If MenuOpt.CheckState = CheckState.Checked Then pobjMF.RegistorySave("MenuOpt", 1) Else pobjMF.RegistorySave("MenuOpt", 0)
-            If ShortcutOpt.CheckState = CheckState.Checked Then pobjMF.RegistorySave("ShortcutIconOpt", 1) Else pobjMF.RegistorySave("ShortcutIconOpt", 0)
+            If StartupOpt.CheckState = CheckState.Checked Then pobjMF.RegistrySave("StartupOpt", 1) Else pobjMF.RegistrySave("StartupOpt", 0)
+            If MenuOpt.CheckState = CheckState.Checked Then pobjMF.RegistrySave("MenuOpt", 1) Else pobjMF.RegistrySave("MenuOpt", 0)
+            If ShortcutOpt.CheckState = CheckState.Checked Then pobjMF.RegistrySave("ShortcutIconOpt", 1) Else pobjMF.RegistrySave("ShortcutIconOpt", 0)
 
             ' This APPTITLE line is what the /uninstall branch searches for, reading backward, to
             ' learn the title and main file. The loops below also use this exact text to recognise
@@ -1663,12 +1663,12 @@ ErrorHandle:
             If psttSetup.AddinFlg = True Then
                 ' An example of the stored command: C:\Tools\setup.exe /u /h "C:\Tools\setup.log".
                 ' Add-in products carry /h, which the uninstall uses to set AddinFlg.
-                pobjMF.RegistorySave("UninstallString", pstrSetupPath & "\" & pstrMyFilename & " /u /h """ & pstrSetupLogFilename & """")
+                pobjMF.RegistrySave("UninstallString", pstrSetupPath & "\" & pstrMyFilename & " /u /h """ & pstrSetupLogFilename & """")
             Else
-                pobjMF.RegistorySave("UninstallString", pstrSetupPath & "\" & pstrMyFilename & " /u """ & pstrSetupLogFilename & """")
+                pobjMF.RegistrySave("UninstallString", pstrSetupPath & "\" & pstrMyFilename & " /u """ & pstrSetupLogFilename & """")
             End If
 
-            pobjMF.RegistorySave("DisplayIcon", pstrSetupPath & "\" & pstrMyFilename)
+            pobjMF.RegistrySave("DisplayIcon", pstrSetupPath & "\" & pstrMyFilename)
 
             SetSKLIB(strKey, pstrSetupPath)
 

@@ -136,7 +136,7 @@ Public Class MyFunction
         AllSet
         PointSet
     End Enum
-    Public Function GetProssesID(ByVal Handle As Integer) As Integer
+    Public Function GetProcessID(ByVal Handle As Integer) As Integer
         ' Handleのウインドウのプロセスハンドル取得
         Dim lngpid As Integer
         Dim intLoop As Integer
@@ -1026,7 +1026,7 @@ Err:
 
     Public Sub SaveFormStyle(ByVal AForm As System.Windows.Forms.Form, ByVal BaseSection As String)
         ' Every registry read and write in this class uses the shared section fields. Setting them
-        ' here redirects any later RegistoryGet or RegistorySave to HKCU\<BaseSection>\WSize\<form
+        ' here redirects any later RegistryGet or RegistrySave to HKCU\<BaseSection>\WSize\<form
         ' name>.
         mhkeyRegTopKey = REGHKEY.HKEY_CURRENT_USER
         mstrRegSection = BaseSection & "\WSize\" & AForm.Name
@@ -1037,13 +1037,13 @@ Err:
             ' un-maximized bounds. While minimized nothing is written, so the form does not come
             ' back off screen or minimized.
             If .WindowState = FormWindowState.Maximized Then
-                RegistorySave("State", CInt(.WindowState))
+                RegistrySave("State", CInt(.WindowState))
             ElseIf .WindowState = FormWindowState.Normal Then
-                RegistorySave("Left", .Left)
-                RegistorySave("Top", .Top)
-                RegistorySave("Width", .Width)
-                RegistorySave("Height", .Height)
-                RegistorySave("State", CInt(.WindowState))
+                RegistrySave("Left", .Left)
+                RegistrySave("Top", .Top)
+                RegistrySave("Width", .Width)
+                RegistrySave("Height", .Height)
+                RegistrySave("State", CInt(.WindowState))
             End If
         End With
     End Sub
@@ -1062,14 +1062,14 @@ Err:
                 ' happens over the saved normal bounds, and un-maximizing later returns the form
                 ' to them.
                 Case SFSSETTYPE.AllSet
-                    .Width = CInt(RegistoryGet("Width", DefSize.Width))
-                    .Height = CInt(RegistoryGet("Height", DefSize.Height))
-                    .Left = CInt(RegistoryGet("Left", DefPoint.X))
-                    .Top = CInt(RegistoryGet("Top", DefPoint.Y))
-                    .WindowState = CInt(RegistoryGet("State", FormWindowState.Normal))
+                    .Width = CInt(RegistryGet("Width", DefSize.Width))
+                    .Height = CInt(RegistryGet("Height", DefSize.Height))
+                    .Left = CInt(RegistryGet("Left", DefPoint.X))
+                    .Top = CInt(RegistryGet("Top", DefPoint.Y))
+                    .WindowState = CInt(RegistryGet("State", FormWindowState.Normal))
                 Case SFSSETTYPE.PointSet
-                    .Left = CInt(RegistoryGet("Left", DefPoint.X))
-                    .Top = CInt(RegistoryGet("Top", DefPoint.Y))
+                    .Left = CInt(RegistryGet("Left", DefPoint.X))
+                    .Top = CInt(RegistryGet("Top", DefPoint.Y))
             End Select
         End With
         Exit Sub
@@ -1131,7 +1131,7 @@ eL1:
     End Function
 
 
-    Public Function RegistoryGet(ByVal Key As String, ByVal DefValue As Object) As Object
+    Public Function RegistryGet(ByVal Key As String, ByVal DefValue As Object) As Object
         Dim RegistryPath As String
         Dim RetValue As Object
 
@@ -1171,7 +1171,7 @@ eL1:
 
     End Function
 
-    Public Function RegistorySave(ByVal Key As String, ByVal NewValue As Object) As Boolean
+    Public Function RegistrySave(ByVal Key As String, ByVal NewValue As Object) As Boolean
         On Error GoTo eL1
         Dim RegistryPath As String
 
@@ -1203,7 +1203,7 @@ eL1:
 
     End Function
 
-    Public Property RegSeciton() As String
+    Public Property RegSection() As String
         Get
             Return (mstrRegSection)
         End Get

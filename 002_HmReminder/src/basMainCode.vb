@@ -25,7 +25,7 @@ Module basMainCode
     Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Public Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As Integer
     Public Declare Function FindWindow Lib "user32.dll" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpClassName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpWindowName As String) As Integer
-    Public Declare Function GetLastActivePopup Lib "user32" (ByVal hwndOwnder As Integer) As Integer
+    Public Declare Function GetLastActivePopup Lib "user32" (ByVal hwndOwner As Integer) As Integer
     Public Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
     Public Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As Integer, ByVal lpString As String, ByVal cch As Integer) As Integer
     Public Declare Function GetParent Lib "user32" (ByVal hwnd As Integer) As Integer
@@ -1922,7 +1922,7 @@ JUMP:
     ''' without "=" is kept whole. Stops at the first empty line or after 100 entries and returns
     ''' the count.
     ''' </summary>
-    Public Function GetToAdderssList(ByRef ArrBuf() As String) As Integer
+    Public Function GetToAddressList(ByRef ArrBuf() As String) As Integer
         Dim strBuf(100) As String
         Dim strTempID As String
         Dim lngCount As Integer

@@ -1413,7 +1413,7 @@ Public Class frmRemWin
 
         ReDim strList(100)
         intAddressCount = -1
-        intEnd = GetToAdderssList(strList)
+        intEnd = GetToAddressList(strList)
         intCount = 0
         AddressList.Items.Clear()
 

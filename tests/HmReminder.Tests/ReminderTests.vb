@@ -151,8 +151,8 @@ Public Class ReminderTests
             pclsMF.SaveFormStyle(objForm, "Software\Evdeza\HmReminder")
         End Using
 
-        Assert.Equal(40, CInt(pclsMF.RegistoryGet("Left", -1)))
-        Assert.Equal(0, CInt(pclsMF.RegistoryGet("State", -1)))
+        Assert.Equal(40, CInt(pclsMF.RegistryGet("Left", -1)))
+        Assert.Equal(0, CInt(pclsMF.RegistryGet("State", -1)))
     End Sub
 
     <Fact>
