@@ -144,10 +144,10 @@ Partial Public Class MainWin
             '***** インストール処理 *****
             Case "/install"
                 ''***** インストール情報ファイルからインストール用の情報を取得する *****
-                ReDim psttSetup.Files(1000)
-                ReDim psttSetup.Regs(1000)
-                ReDim psttSetup.RemoveRegs(1000)
-                ReDim psttSetup.MenuItem(1000)
+                ReDim psttSetup.Files(MAXSETUPFILES)
+                ReDim psttSetup.Regs(MAXSETUPFILES)
+                ReDim psttSetup.RemoveRegs(MAXSETUPFILES)
+                ReDim psttSetup.MenuItem(MAXSETUPFILES)
                 pstrSetupIniFilename = strArgv(1)
 
                 strLine = My.Application.Info.DirectoryPath & "\" & pstrSetupIniFilename
@@ -456,9 +456,9 @@ Partial Public Class MainWin
                 InfoPanel.Visible = False
                 pclsCONTROL.Move(InfoPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                 pclsCONTROL.Move(InfoLabel, pclsCONTROL.FORMMARGIN / 2, (InfoPanel.ClientRectangle.Height - InfoLabel.Height) / 2, InfoPanel.ClientRectangle.Width - pclsCONTROL.FORMMARGIN, -1)
-                ReDim psttSetup.Files(1000)
-                ReDim psttSetup.Regs(1000)
-                ReDim psttSetup.RemoveRegs(1000)
+                ReDim psttSetup.Files(MAXSETUPFILES)
+                ReDim psttSetup.Regs(MAXSETUPFILES)
+                ReDim psttSetup.RemoveRegs(MAXSETUPFILES)
 
                 pstrRunPath = My.Application.Info.DirectoryPath
 
@@ -844,7 +844,7 @@ ErrorHandle:
         ' Each source file beside the running installer gets up to three delete attempts, with
         ' DoEvents between them so a lock can clear. The setup file is removed last in the same
         ' way.
-        For intI = 1 To 1000
+        For intI = 1 To MAXSETUPFILES
             If psttSetup.Files(intI).Filename = "" Then Exit For
             strFilename = strRunPath & "\" & psttSetup.Files(intI).Filename
             intRetryCount = 0
@@ -1014,7 +1014,7 @@ ErrorHandle:
                     Exit Do
                 Else
                     '秀丸エディタを終了させる
-                    SendMessageTimeout(hwnd, 1182, 0, 0, 3, 500, lngResult)
+                    SendMessageTimeout(hwnd, 1182, 0, 0, SMTO_ABORTIFHUNG Or SMTO_BLOCK, 500, lngResult)
 
                     ' ダイアログが表示されている場合を調べる
                     intRetValue = GetLastActivePopup(hwnd)
@@ -1033,9 +1033,9 @@ ErrorHandle:
                         End If
                         Continue Do
                     Else
-                        ' Message 16 is sent with a 500 ms timeout. The loop then looks the window
+                        ' WM_CLOSE is sent with a 500 ms timeout. The loop then looks the window
                         ' up again, so a second editor window is handled on the next pass.
-                        SendMessageTimeout(hwnd, 16, 0, 0, 3, 500, lngResult)
+                        SendMessageTimeout(hwnd, WM_CLOSE, 0, 0, SMTO_ABORTIFHUNG Or SMTO_BLOCK, 500, lngResult)
                     End If
                 End If
             Loop
@@ -1083,9 +1083,9 @@ ErrorHandle:
 
                     ' Each PostMessage is guarded by IsWindow, because the window may already have
                     ' closed after the previous command. The 100 ms sleeps give it time to react.
-                    If IsWindow(hwnd) <> 0 Then PostMessage(hwnd, 273, 40157, 0)
+                    If IsWindow(hwnd) <> 0 Then PostMessage(hwnd, WM_COMMAND, 40157, 0)
                     Sleep(100)
-                    If IsWindow(hwnd) <> 0 Then PostMessage(hwnd, 273, 40085, 0)
+                    If IsWindow(hwnd) <> 0 Then PostMessage(hwnd, WM_COMMAND, 40085, 0)
                     Sleep(100)
 
                     Dim intStartTick As Integer
@@ -1229,7 +1229,7 @@ ErrorHandle:
         pintAllFileSize = 0
         ' Files are numbered from 1, and the first empty name ends the list. Every listed file
         ' must exist beside the installer before anything is copied.
-        For intI = 1 To 1000
+        For intI = 1 To MAXSETUPFILES
             If psttSetup.Files(intI).Filename = "" Then Exit For
 
             strFilename = psttSetup.Files(intI).Filename
@@ -1310,7 +1310,7 @@ ErrorHandle:
             Dim strValue As String
 
             strLogInfo2 = ""
-            For intI = 1 To 1000
+            For intI = 1 To MAXSETUPFILES
                 With psttSetup.Regs(intI)
                     If .RegHKey = "" Then Exit For
 
@@ -1428,7 +1428,7 @@ ErrorHandle:
 
             ' Every removal entry is only logged here, with the fields hive, section and key. The
             ' uninstall acts on it.
-            For intI = 1 To 1000
+            For intI = 1 To MAXSETUPFILES
                 With psttSetup.RemoveRegs(intI)
                     If .RegHKey = "" Then Exit For
                     strLogInfo2 = "REMOVEREG," & .RegHKey & "," & .RegSection & "," & .RegKey
@@ -1524,7 +1524,7 @@ ErrorHandle:
                     End If
 
                     strMenuInfo = ""
-                    For intI = 1 To 1000
+                    For intI = 1 To MAXSETUPFILES
                         With psttSetup.MenuItem(intI)
                             If .Title = "" Then Exit For
                             strLine = ""
