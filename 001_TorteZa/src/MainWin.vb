@@ -27,7 +27,7 @@ Partial Public Class MainWin
             If strSubkeys.Length <> 0 Then
                 For intI = 0 To strSubkeys.Length - 1
                     pclsREG.SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & strSubkeys(intI)
-                    pclsREG.GetValue("UninstallString", "", strUninstallString)
+                    pclsREG.GetValue(REGKEY_UNINSTALLSTRING, "", strUninstallString)
                     If InStr(1, LCase(strUninstallString), "\setup_s.exe") <> 0 Then
                         bolFoundFlg = True
                         Exit For
@@ -49,7 +49,7 @@ Partial Public Class MainWin
             If strSubkeys.Length <> 0 Then
                 For intI = 0 To strSubkeys.Length - 1
                     pclsREG.SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & strSubkeys(intI)
-                    pclsREG.GetValue("UninstallString", "", strUninstallString)
+                    pclsREG.GetValue(REGKEY_UNINSTALLSTRING, "", strUninstallString)
                     If InStr(1, LCase(strUninstallString), LCase(pstrSystemFolder & "\torteza.exe")) <> 0 Then
                         bolFoundFlg = True
                         Exit For
@@ -357,7 +357,7 @@ Partial Public Class MainWin
                         End
                     End If
                     Select Case psttSetup.AppTitle
-                        Case "秀丸アドレス帳シンクロナイザ"
+                        Case APPTITLE_FOR_TKCSYNC
                             If Not CheckRunApp(0, psttSetup.AppTitle, psttSetup.SetupFilename) Then
                                 pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                                 MessageLabel.TextAlign = ContentAlignment.MiddleCenter
@@ -370,7 +370,7 @@ Partial Public Class MainWin
                                 Me.Close()
                                 End
                             End If
-                        Case "Hidemarnet Explorer with FTPS"
+                        Case APPTITLE_FOR_HMNETEX
                     End Select
                 Else
                     If Not CheckRunApp(0, psttSetup.AppTitle, psttSetup.SetupFilename) Then
@@ -394,7 +394,7 @@ Partial Public Class MainWin
                 'インストールすると、VB版秀丸パブリッシャーのアンインストールがエラーとなり、
                 '正常にアンインストールを行うことが出来ないので、それについて警告を出します。
                 Select Case psttSetup.AppTitle
-                    Case "秀丸パブリッシャー"
+                    Case APPTITLE_FOR_HMPV
                         If psttSetup.VB6InstallFlg Then
                             strMsg = "　VB版秀丸パブリッシャーがインストールされている可能性があります。" & vbCrLf
                             strMsg = strMsg & "　64bit版秀丸パブリッシャーをインストールすると、VB版秀丸パブリッシャーは動作しなくなります。" & vbCrLf
@@ -412,7 +412,7 @@ Partial Public Class MainWin
                             End If
                         End If
 
-                    Case "Hidemarnet Explorer with FTPS"
+                    Case APPTITLE_FOR_HMNETEX
                         If psttSetup.VB6InstallFlg Then
                             strMsg = "　VB版Hidemarnet Explorerがインストールされている可能性があります。" & vbCrLf
                             strMsg = strMsg & "　Hidemarnet Explorer with FTPSをインストールすると、VB版Hidemarnet Explorerは動作しなくなります。" & vbCrLf
@@ -574,7 +574,7 @@ Partial Public Class MainWin
                     End If
 
                     Select Case psttSetup.AppTitle
-                        Case "秀丸アドレス帳シンクロナイザ"
+                        Case APPTITLE_FOR_TKCSYNC
                             If Not CheckRunApp(1, psttSetup.AppTitle, psttSetup.SetupFilename) Then
                                 pclsCONTROL.Move(MainPanel, pclsCONTROL.FORMMARGIN, pclsCONTROL.FORMMARGIN, Me.ClientRectangle.Width - pclsCONTROL.FORMMARGIN * 2, Me.ClientRectangle.Height - pclsCONTROL.FORMMARGIN * 2)
                                 MessageLabel.TextAlign = ContentAlignment.MiddleCenter
@@ -587,7 +587,7 @@ Partial Public Class MainWin
                                 Me.Close()
                                 End
                             End If
-                        Case "Hidemarnet Explorer with FTPS"
+                        Case APPTITLE_FOR_HMNETEX
                     End Select
                 Else
                     If Not CheckRunApp(1, psttSetup.AppTitle, psttSetup.SetupFilename) Then
@@ -1148,7 +1148,7 @@ ErrorHandle:
         ' closes the editor first and then the mail client. A refusal at either step returns
         ' False, and the caller then ends the setup.
         Select Case psttSetup.AppTitle
-            Case "秀丸アドレス帳シンクロナイザ"
+            Case APPTITLE_FOR_TKCSYNC
                 If Not EndHidemaruMail() Then Return False
             Case Else
                 If Not EndHidemaru() Then Return False
@@ -1464,7 +1464,7 @@ ErrorHandle:
 
                     ' For the address-book synchroniser, an existing startup link that was started
                     ' with /s keeps that argument after reinstall.
-                    If psttSetup.AppTitle = "秀丸アドレス帳シンクロナイザ" Then
+                    If psttSetup.AppTitle = APPTITLE_FOR_TKCSYNC Then
                         strStartupLink = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.Startup, True) & "\" & strStartUpTitle & ".lnk"
                         If pclsFiles.CheckFile(strStartupLink) Then
                             With CreateObject("WScript.Shell")
@@ -1663,9 +1663,9 @@ ErrorHandle:
             If psttSetup.AddinFlg = True Then
                 ' An example of the stored command: C:\Tools\setup.exe /u /h "C:\Tools\setup.log".
                 ' Add-in products carry /h, which the uninstall uses to set AddinFlg.
-                pobjMF.RegistrySave("UninstallString", pstrSetupPath & "\" & pstrMyFilename & " /u /h """ & pstrSetupLogFilename & """")
+                pobjMF.RegistrySave(REGKEY_UNINSTALLSTRING, pstrSetupPath & "\" & pstrMyFilename & " /u /h """ & pstrSetupLogFilename & """")
             Else
-                pobjMF.RegistrySave("UninstallString", pstrSetupPath & "\" & pstrMyFilename & " /u """ & pstrSetupLogFilename & """")
+                pobjMF.RegistrySave(REGKEY_UNINSTALLSTRING, pstrSetupPath & "\" & pstrMyFilename & " /u """ & pstrSetupLogFilename & """")
             End If
 
             pobjMF.RegistrySave("DisplayIcon", pstrSetupPath & "\" & pstrMyFilename)
@@ -1735,7 +1735,7 @@ ErrorHandle:
             strMsg = strMsg & "　" & psttSetup.AppTitle & " のインストールは正常に完了しました。" & vbCrLf & vbCrLf
             If psttSetup.AddinFlg = True Then
                 Select Case psttSetup.AppTitle
-                    Case "秀丸アドレス帳シンクロナイザ"
+                    Case APPTITLE_FOR_TKCSYNC
                     Case Else
                         strMsg = strMsg & "　秀丸エディタを起動してご確認ください。" & vbCrLf
                 End Select
@@ -1745,14 +1745,14 @@ ErrorHandle:
             MsgBox(strMsg, MsgBoxStyle.Information, Me.Text)
 
             Select Case psttSetup.AppTitle
-                Case "秀丸パブリッシャー"
+                Case APPTITLE_FOR_HMPV
                     strMsg = ""
                     strMsg = strMsg & "　秀丸パブリッシャーを使用するには、秀丸エディタの動作環境ダイアログの"
                     strMsg = strMsg & "「印刷」にて「秀丸パブリッシャーを使用」と言うオプションの設定を行ってください。" & vbCrLf & vbCrLf
                     strMsg = strMsg & "　オプションの設定後、秀丸エディタの印刷コマンドを実行して印刷ダイアログとして"
                     strMsg = strMsg & "秀丸パブリッシャーのダイアログが表示されることを確認してください。"
                     MsgBox(strMsg, MsgBoxStyle.Information, Me.Text)
-                Case "Hidemarnet Explorer with FTPS"
+                Case APPTITLE_FOR_HMNETEX
                     strMsg = ""
                     strMsg = strMsg & "　Hidemarnet Explorer with FTPSを使用するには、秀丸エディタの動作環境ダイアログの"
                     strMsg = strMsg & "「ファイル」にて「Hidemarnet Explorerを使う」と言うオプションの設定を行ってください。" & vbCrLf
@@ -1765,7 +1765,7 @@ ErrorHandle:
                     strMsg = ""
                     strMsg = strMsg & "　秀丸アマゾンサーチを利用するには、スタートメニュー内の「秀丸アマゾンサーチ」から実行してください。" & vbCrLf
                     MsgBox(strMsg, MsgBoxStyle.Information, Me.Text)
-                Case "秀丸アドレス帳シンクロナイザ"
+                Case APPTITLE_FOR_TKCSYNC
                     strMsg = ""
                     strMsg = strMsg & "　" & psttSetup.AppTitle & "を利用するには、Googleアカウントに、"
                     strMsg = strMsg & psttSetup.AppTitle & "を登録する必要があります。" & vbCrLf & vbCrLf
@@ -1853,7 +1853,7 @@ ErrorHandle:
                 pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_USERS
                 strLine = ""
                 Select Case psttSetup.AppTitle
-                    Case "秀丸パブリッシャー"
+                    Case APPTITLE_FOR_HMPV
                         pclsREG.SubKey = strSubkeys(intArgc) & "\Software\Evdeza\" & psttSetup.AppKey & "\Conf"
                         strLine = "AppPath"
                     Case Else
@@ -2230,9 +2230,9 @@ ErrorHandle:
         ' The address-book synchroniser's startup link is removed here by its fixed name, the
         ' application title plus .lnk, in addition to any logged shortcut.
         Select Case psttSetup.AppTitle
-            Case "秀丸パブリッシャー"
+            Case APPTITLE_FOR_HMPV
 
-            Case "秀丸アドレス帳シンクロナイザ"
+            Case APPTITLE_FOR_TKCSYNC
                 Dim strStartupLink As String = ""
                 strStartupLink = pclsSYSTEM.GetSpecialFolder(clsSystem.SpecialFolderKind.Startup, True) & "\" & psttSetup.AppTitle & ".lnk"
                 If pclsFiles.CheckFile(strStartupLink) Then pclsFiles.DeleteFile(strStartupLink, FileSystemHelper.FILEDELETEMODE.NoMessage)
@@ -2285,12 +2285,12 @@ ErrorHandle:
         MsgBox(strLine, vbInformation, Me.Text)
 
         Select Case psttSetup.AppTitle
-            Case "秀丸リマインダ"
+            Case APPTITLE_FOR_HMREMINDER
                 strLine = ""
                 strLine = "　秀丸リマインダのデータフォルダは削除されずに残っています。" & vbCrLf & vbCrLf
                 strLine = strLine & "　そのまま残しておいて問題ありませんが、削除する場合は手作業で削除をお願いします。" & vbCrLf
                 MsgBox(strLine, vbInformation, Me.Text)
-            Case "秀丸パブリッシャー"
+            Case APPTITLE_FOR_HMPV
                 strLine = ""
                 strLine = "　秀丸パブリッシャーの印刷テンプレートフォルダは削除されずに残っています。" & vbCrLf
                 strLine = strLine & "　そのまま残しておいても問題ありませんが、削除する場合は"
