@@ -885,7 +885,6 @@ ErrorHandle:
         On Error Resume Next
 
         Dim strLogInfo As String = ""
-        Dim regionservices As New RegistrationServices()
 
         Select Case EndMode
             Case 0
@@ -1207,7 +1206,6 @@ ErrorHandle:
         Dim strMsg As String = ""
         Dim intI As Integer
         Dim strFilename As String
-        Dim strLogInfo As String = ""
 
 
         pstrSetupPath = InstallFolder.Text
@@ -1658,7 +1656,6 @@ ErrorHandle:
             strLogInfo2 = "APPTITLE," & psttSetup.AppTitle & "," & psttSetup.SetupFilename
             InfoLog(strLogInfo2)
 
-            Dim strSysFolder As String = pobjMF.GetSystemFolder()
             Dim strLogFilename As String = pclsFiles.GetFileInfo(pstrSetupLogFilename, FileSystemHelper.FileInfoItem.Name)
             If psttSetup.AddinFlg = True Then
                 ' An example of the stored command: C:\Tools\setup.exe /u /h "C:\Tools\setup.log".
@@ -1821,8 +1818,6 @@ ErrorHandle:
         Dim strTmpArgv() As String
         Dim strTmpArgv2() As String
         Dim intArgc As Integer
-        Dim intI As Integer = 0
-        Dim bolOkFlg As Boolean = False
         Dim bolCreated As Boolean = False
         Dim strCreatedFilename As String = ""
         Dim intErrCount As Integer = 0
@@ -2215,11 +2210,9 @@ ErrorHandle:
                         ' file exists.
                         pobjMF.ShellEx(strRegSvr, " /u /s """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSHidden, True, 0)
 
-                        Dim strResult As String = ""
                         Dim strWow32Folder As String = ""
 
-                        strResult = pobjMF.GetWindowsFolder()
-                        strWow32Folder = strResult & "\SysWOW64"
+                        strWow32Folder = pobjMF.GetWindowsFolder() & "\SysWOW64"
                         strRegSvr = strWow32Folder & "\regsvr32.exe"
 
                         If pclsFiles.CheckFile(strRegSvr) Then pobjMF.ShellEx(strRegSvr, " /u /s """ & strTmpArgv(1) & """", MyFunction.SHEX.shexWSHidden, True, 0)
