@@ -1248,12 +1248,12 @@ ErrorHandle:
         ' the uninstaller.
         pintAllFileSize = pintAllFileSize + FileLen(pstrRunPath & "\" & pstrMyFilename)
 
-        Dim intFreeByte As Integer = pclsFiles.GetDriveFreeSpace(pstrSetupPath)
+        Dim intFreeMB As Integer = pclsFiles.GetDriveFreeSpace(pstrSetupPath)
 
         ' The total size is converted to mebibytes and given 50% headroom before it is compared
         ' with the drive's free-space figure. For example, 20,971,520 bytes gives 20, which needs
         ' more than 30 free.
-        If pintAllFileSize / 1024 / 1024 * 1.5 > intFreeByte Then
+        If pintAllFileSize / 1024 / 1024 * 1.5 > intFreeMB Then
             strMsg = ""
             strMsg = strMsg & "　指定されたインストール先ドライブの"
             strMsg = strMsg & "空き容量が足りません。" & vbCrLf
@@ -1584,7 +1584,7 @@ ErrorHandle:
             pobjMF.RegTopKey = MyFunction.REGHKEY.HKEY_LOCAL_MACHINE
             pobjMF.RegSection = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & strKey
 
-            Dim strDispayName As String = ""
+            Dim strDisplayName As String = ""
 
             Dim strVersion As String = pclsFiles.GetFileVersion(pstrSetupPath & "\" & psttSetup.SetupFilename)
             Dim strVersionMajor As String = ""
@@ -1634,9 +1634,9 @@ ErrorHandle:
             End If
 
 
-            strDispayName = psttSetup.AppTitle & " (" & strVersion & ")"
+            strDisplayName = psttSetup.AppTitle & " (" & strVersion & ")"
 
-            pobjMF.RegistrySave("DisplayName", strDispayName)
+            pobjMF.RegistrySave("DisplayName", strDisplayName)
             pobjMF.RegistrySave("InstallLocation", pstrSetupPath)
             pobjMF.RegistrySave("Publisher", psttSetup.PublisherName)
             pobjMF.RegistrySave("DisplayVersion", strVersion)
@@ -1671,10 +1671,10 @@ ErrorHandle:
 
             InfoLabel.Text = "アンインストール用の情報ファイルを用意しています..."
             My.Application.DoEvents()
-            Dim strStartupLogFile As String
+            Dim strReminderStartupLink As String
             ' This is the all-users startup link of 秀丸リマインダ. It is removed below only when an
             ' older log of the same product mentions it.
-            strStartupLogFile = CreateObject("WScript.Shell").SpecialFolders.Item("AllUsersStartup") & "\秀丸リマインダ.lnk"
+            strReminderStartupLink = CreateObject("WScript.Shell").SpecialFolders.Item("AllUsersStartup") & "\秀丸リマインダ.lnk"
             Dim strTempLogText As String = ""
             For intI = 0 To 99
                 strLogFilename = ""
@@ -1694,7 +1694,7 @@ ErrorHandle:
                         ' leaves one log per product and folder. If that old log mentions the
                         ' all-users 秀丸リマインダ startup link, the link is deleted too.
                         If InStr(1, strTempLogText, strLogInfo2) <> 0 Then
-                            If InStr(1, strTempLogText, strStartupLogFile, CompareMethod.Text) <> 0 Then pclsFiles.DeleteFile(strStartupLogFile, FileSystemHelper.FILEDELETEMODE.NoMessage)
+                            If InStr(1, strTempLogText, strReminderStartupLink, CompareMethod.Text) <> 0 Then pclsFiles.DeleteFile(strReminderStartupLink, FileSystemHelper.FILEDELETEMODE.NoMessage)
                             pclsFiles.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
                         End If
                     End If
