@@ -1821,12 +1821,12 @@ ErrorHandle:
         Dim bolCreated As Boolean = False
         Dim strCreatedFilename As String = ""
         Dim intErrCount As Integer = 0
-        Dim strOtherRegTitle As String = ""
+        Dim strOtherRegPath As String = ""
         Dim strRunPath As String = ""
         Dim intPos As Integer = 0
 
         Dim strSubkeys() As String = New String() {}
-        Dim strOtherRegInstallPath() As String = New String() {}
+        Dim strOtherSIDKeys() As String = New String() {}
 
         pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_USERS
         pclsREG.SubKey = ""
@@ -1837,14 +1837,14 @@ ErrorHandle:
 
         ' This gives intPos + 1 slots. Matching user SIDs are stored from index 0 upward, and the
         ' REMOVEREG loop stops at the first empty slot.
-        ReDim strOtherRegInstallPath(intPos)
+        ReDim strOtherSIDKeys(intPos)
 
         For intArgc = 0 To strSubkeys.Length - 1
             ' Only SIDs of the form S-1-5-21-… are checked; these are user accounts. A user whose
             ' stored program path equals this install folder gets the REMOVEREG entries replayed
             ' under their own hive as well.
             If InStr(1, strSubkeys(intArgc), "S-1-5-21", CompareMethod.Text) <> 0 Then
-                strOtherRegTitle = ""
+                strOtherRegPath = ""
                 pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_USERS
                 strLine = ""
                 Select Case psttSetup.AppTitle
@@ -1857,17 +1857,17 @@ ErrorHandle:
                 End Select
                 ' The Publisher product keeps its path as AppPath under Conf. The other products
                 ' keep it as MyPath under Config.
-                If pclsREG.GetValue(strLine, "", strOtherRegTitle) Then
-                    If strOtherRegTitle <> "" Then
-                        If LCase(psttSetup.InstallPath) = LCase(strOtherRegTitle) Then
-                            strOtherRegInstallPath(intErrCount) = strSubkeys(intArgc)
+                If pclsREG.GetValue(strLine, "", strOtherRegPath) Then
+                    If strOtherRegPath <> "" Then
+                        If LCase(psttSetup.InstallPath) = LCase(strOtherRegPath) Then
+                            strOtherSIDKeys(intErrCount) = strSubkeys(intArgc)
                             intErrCount = intErrCount + 1
                         End If
                     End If
                 End If
             End If
         Next
-        strOtherRegTitle = ""
+        strOtherRegPath = ""
 
         pbolUninstallFlg = False
 
@@ -2118,21 +2118,21 @@ ErrorHandle:
                     Case "REMOVEREG"
                         RemoveReg(strTmpArgv)
 
-                        For intErrCount = 0 To strOtherRegInstallPath.Length - 1
-                            If strOtherRegInstallPath(intErrCount) = "" Then Exit For
+                        For intErrCount = 0 To strOtherSIDKeys.Length - 1
+                            If strOtherSIDKeys(intErrCount) = "" Then Exit For
                             ' This is a fresh array for RemoveReg. Index 1 is the hive, index 2 is
                             ' the section prefixed with the user's SID, and index 3 is the value
                             ' name when the log line had one. Index 0 is left unused.
                             ReDim strTmpArgv2(strTmpArgv.Length)
                             strTmpArgv2(1) = "HKEY_USERS"
-                            strTmpArgv2(2) = strOtherRegInstallPath(intErrCount) & "\" & strTmpArgv(2)
+                            strTmpArgv2(2) = strOtherSIDKeys(intErrCount) & "\" & strTmpArgv(2)
                             If UBound(strTmpArgv2) > 2 Then strTmpArgv2(3) = strTmpArgv(3)
 
                             RemoveReg(strTmpArgv2)
                             strTmpArgv2 = Nothing
                         Next
 
-                        RemoveRegSKLIB(strOtherRegInstallPath)
+                        RemoveRegSKLIB(strOtherSIDKeys)
 
                     Case "REGASM"
                         Dim strAsmReg As String = psttSetup.InstallPath & "\" & pstrMyFilename
