@@ -1809,7 +1809,7 @@ ErrorHandle:
          ByVal e As System.EventArgs) _
          Handles OkKey2.Click
         ' Every failing statement is skipped, so the uninstall always reaches the summary message.
-        ' Failures are reported only through strCreatedFilename.
+        ' Failures are reported only through strErrorList.
         On Error Resume Next
 
         ' アンインストール処理
@@ -1818,8 +1818,8 @@ ErrorHandle:
         Dim strTmpArgv() As String
         Dim strTmpArgv2() As String
         Dim intArgc As Integer
-        Dim bolCreated As Boolean = False
-        Dim strCreatedFilename As String = ""
+        Dim bolDeleted As Boolean = False
+        Dim strErrorList As String = ""
         Dim intErrCount As Integer = 0
         Dim strOtherRegPath As String = ""
         Dim strRunPath As String = ""
@@ -1930,10 +1930,10 @@ ErrorHandle:
 
                     Case "MAKESICON"
                         intErrCount = 0
-                        bolCreated = False
+                        bolDeleted = False
                         Do
                             If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                bolCreated = True
+                                bolDeleted = True
                                 Exit Do
                             End If
 
@@ -1947,13 +1947,13 @@ ErrorHandle:
                         Loop
                         ' Files that could not be deleted are collected here rather than reported
                         ' one by one. All of them are shown in the final message.
-                        If bolCreated = False Then
-                            strCreatedFilename = strCreatedFilename & "・" & "インストール時に作成したショートカットファイル「" & strTmpArgv(1) & "」"
-                            strCreatedFilename = strCreatedFilename & "が削除できませんでした。" & vbCrLf
+                        If bolDeleted = False Then
+                            strErrorList = strErrorList & "・" & "インストール時に作成したショートカットファイル「" & strTmpArgv(1) & "」"
+                            strErrorList = strErrorList & "が削除できませんでした。" & vbCrLf
                         End If
                     Case "COPYFILE"
                         intErrCount = 0
-                        bolCreated = False
+                        bolDeleted = False
                         Dim strFilename As String
                         strFilename = pclsFiles.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
 
@@ -1963,7 +1963,7 @@ ErrorHandle:
                         If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                             Do
                                 If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                    bolCreated = True
+                                    bolDeleted = True
                                     Exit Do
                                 End If
 
@@ -1979,7 +1979,7 @@ ErrorHandle:
                             If IsDeleteSKLIB(strTmpArgv(1)) Then
                                 Do
                                     If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                        bolCreated = True
+                                        bolDeleted = True
                                         Exit Do
                                     End If
 
@@ -1997,22 +1997,22 @@ ErrorHandle:
                         ' product's main file, matched by name and ignoring case. The final
                         ' cleanup at the end depends on this flag. If that file cannot be deleted,
                         ' the uninstall entry and the log stay so the uninstall can be run again.
-                        If bolCreated Then
+                        If bolDeleted Then
                             If LCase(psttSetup.SetupFilename) = LCase(strFilename) Then pbolUninstallFlg = True
                         Else
-                            strCreatedFilename = strCreatedFilename & "・" & "インストール時にコピーしたファイル「" & strTmpArgv(1) & "」"
-                            strCreatedFilename = strCreatedFilename & "が削除できませんでした。" & vbCrLf
+                            strErrorList = strErrorList & "・" & "インストール時にコピーしたファイル「" & strTmpArgv(1) & "」"
+                            strErrorList = strErrorList & "が削除できませんでした。" & vbCrLf
                         End If
 
                     Case "OVERWRITE"
                         intErrCount = 0
-                        bolCreated = False
+                        bolDeleted = False
                         Dim strFilename As String
                         strFilename = pclsFiles.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
                         If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                             Do
                                 If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                    bolCreated = True
+                                    bolDeleted = True
                                     Exit Do
                                 End If
 
@@ -2023,7 +2023,7 @@ ErrorHandle:
                             If IsDeleteSKLIB(strTmpArgv(1)) Then
                                 Do
                                     If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                        bolCreated = True
+                                        bolDeleted = True
                                         Exit Do
                                     End If
 
@@ -2032,23 +2032,23 @@ ErrorHandle:
                                 Loop While 10 <> intErrCount
                             End If
                         End If
-                        If bolCreated Then
+                        If bolDeleted Then
                             If LCase(psttSetup.SetupFilename) = LCase(strFilename) Then pbolUninstallFlg = True
                         Else
-                            strCreatedFilename = strCreatedFilename & "・" & "インストール時に上書きコピーしたファイル「" & strTmpArgv(1) & "」"
-                            strCreatedFilename = strCreatedFilename & "が削除できませんでした。" & vbCrLf
+                            strErrorList = strErrorList & "・" & "インストール時に上書きコピーしたファイル「" & strTmpArgv(1) & "」"
+                            strErrorList = strErrorList & "が削除できませんでした。" & vbCrLf
                         End If
 
                     Case "COPYCANCEL"
                         intErrCount = 0
-                        bolCreated = False
+                        bolDeleted = False
                         Dim strFilename As String
                         strFilename = pclsFiles.GetFileInfo(strTmpArgv(1), FileSystemHelper.FileInfoItem.Name)
 
                         If Not strTmpArgv(1).IndexOf("sk.lib.dll") <> -1 Then
                             Do
                                 If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                    bolCreated = True
+                                    bolDeleted = True
                                     Exit Do
                                 End If
 
@@ -2059,7 +2059,7 @@ ErrorHandle:
                             If IsDeleteSKLIB(strTmpArgv(1)) Then
                                 Do
                                     If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                        bolCreated = True
+                                        bolDeleted = True
                                         Exit Do
                                     End If
 
@@ -2072,7 +2072,7 @@ ErrorHandle:
                     Case "BACKUPFILE"
 
                         intErrCount = 0
-                        bolCreated = False
+                        bolDeleted = False
                         Dim bolRestore As Boolean = False
                         Dim strFilename As String
 
@@ -2084,7 +2084,7 @@ ErrorHandle:
                         If pclsFiles.CheckFile(strTmpArgv(1)) Then
                             Do
                                 If pclsFiles.DeleteFile(strTmpArgv(1), FileSystemHelper.FILEDELETEMODE.NoMessage) = True Then
-                                    bolCreated = True
+                                    bolDeleted = True
                                     Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
                                     bolRestore = pclsFiles.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
                                     Exit Do
@@ -2093,23 +2093,23 @@ ErrorHandle:
                                 intErrCount = intErrCount + 1
                             Loop While 10 <> intErrCount
 
-                            If bolCreated Then
+                            If bolDeleted Then
                                 If LCase(psttSetup.SetupFilename) = LCase(strFilename) Then pbolUninstallFlg = True
                             Else
-                                strCreatedFilename = strCreatedFilename & "・" & "インストール時にコピーしたファイル「" & strTmpArgv(1) & "」"
-                                strCreatedFilename = strCreatedFilename & "が削除できませんでした。" & vbCrLf
+                                strErrorList = strErrorList & "・" & "インストール時にコピーしたファイル「" & strTmpArgv(1) & "」"
+                                strErrorList = strErrorList & "が削除できませんでした。" & vbCrLf
                             End If
                             If bolRestore = False Then
-                                strCreatedFilename = strCreatedFilename & "・" & "インストール時にバックアップしたファイル「" & strTmpArgv(2) & "」"
-                                strCreatedFilename = strCreatedFilename & "を復元できませんでした。" & vbCrLf
+                                strErrorList = strErrorList & "・" & "インストール時にバックアップしたファイル「" & strTmpArgv(2) & "」"
+                                strErrorList = strErrorList & "を復元できませんでした。" & vbCrLf
                             End If
                         Else
                             Dim strOrgFolder As String = Mid$(strTmpArgv(1), 1, InStrRev(strTmpArgv(1), "\") - 1)
                             bolRestore = pclsFiles.Rename(strOrgFolder & "\" & strTmpArgv(2), Mid$(strTmpArgv(1), Len(strOrgFolder) + 2))
 
                             If bolRestore = False Then
-                                strCreatedFilename = strCreatedFilename & "・" & "インストール時にバックアップしたファイル「" & strTmpArgv(2) & "」"
-                                strCreatedFilename = strCreatedFilename & "を復元できませんでした。" & vbCrLf
+                                strErrorList = strErrorList & "・" & "インストール時にバックアップしたファイル「" & strTmpArgv(2) & "」"
+                                strErrorList = strErrorList & "を復元できませんでした。" & vbCrLf
                             End If
                         End If
 
@@ -2263,16 +2263,16 @@ ErrorHandle:
         strLine = strLine & "　" & psttSetup.AppTitle & " のアンインストールを実行しました。" & vbCrLf & vbCrLf
 
         If pbolUninstallFlg Then
-            If Len(strCreatedFilename) = 0 Then
+            If Len(strErrorList) = 0 Then
                 strLine = strLine & "　アンインストール処理は正常に完了しました。" & vbCrLf
             Else
                 strLine = strLine & "　アンインストール処理は正常に完了しましたが次の問題が発生しました。" & vbCrLf & vbCrLf
-                strLine = strLine & strCreatedFilename & vbCrLf
+                strLine = strLine & strErrorList & vbCrLf
             End If
         Else
             strLine = strLine & "　アンインストール処理は正常に完了出来ませんでした。" & vbCrLf
             strLine = strLine & "アンインストール時に次の問題が発生しました。" & vbCrLf & vbCrLf
-            strLine = strLine & strCreatedFilename & vbCrLf
+            strLine = strLine & strErrorList & vbCrLf
         End If
 
         MsgBox(strLine, vbInformation, Me.Text)
