@@ -59,14 +59,14 @@ Public Class CopyWin
         Dim i As Integer
         Dim strMsg As String
         Dim errmsg As String
-        Dim dspfolder As Double
+        Dim folderattr As Double
         Dim bodyfilename As String
         Dim firstpathpoint As Integer
         Dim movepathname As String
         Dim j As Integer
         Dim sizeverup As Integer
         Dim systempath As String
-        Dim x86path As String
+        Dim strAsmReg As String
 
         ' Under On Error Resume Next, any failing statement is skipped and the next one runs. A
         ' failed assignment leaves its variable unchanged, and a failed PB.Value set leaves the
@@ -89,7 +89,7 @@ Public Class CopyWin
 
         strMsg = ""
         errmsg = ""
-        dspfolder = 0
+        folderattr = 0
 
         bodyfilename = ""
         firstpathpoint = 0
@@ -104,7 +104,7 @@ Public Class CopyWin
 
         ' Files is read from index 1. The first entry with an empty Filename ends the list, and at
         ' most 1000 entries are handled.
-        For i = 1 To 1000
+        For i = 1 To MAXSETUPFILES
 
             ' This is reset per file, so a missing destination always takes the plain copy path.
             pintOverWriteResult = 0
@@ -124,7 +124,7 @@ Public Class CopyWin
                 InstallPathver = ConvMacro(.InstallPath)
 
                 'インストールフォルダのチェック
-                If pobjMF.FolderCheck(InstallPathver, dspfolder) = False Then
+                If pobjMF.FolderCheck(InstallPathver, folderattr) = False Then
 
                     'フォルダがない場合は作成を試みます
                     If pobjMF.FolderCreate(InstallPathver) = False Then
@@ -342,12 +342,12 @@ Public Class CopyWin
         My.Application.DoEvents()
 
         '未登録のアセンブリがあればアセンブリを登録
-        Dim ss As String
-        ss = ""
+        Dim strRegTarget As String
+        strRegTarget = ""
         Dim rs As New RegistrationServices
         MainWin.InfoLabel.Text = "インストールファイル情報を設定しています..."
         My.Application.DoEvents()
-        For i = 1 To 1000
+        For i = 1 To MAXSETUPFILES
             MainWin.InfoLabel.Text = "インストールファイル情報を設定しています(" & i & ")"
             ' The cancel flag is read only here, once per entry. Answering No clears it, so a
             ' later click asks again.
@@ -355,9 +355,9 @@ Public Class CopyWin
                 errmsg = ""
                 errmsg = errmsg & "　インストール処理が完了していません。" & vbCrLf & vbCrLf
                 errmsg = errmsg & "　本当にインストール処理を途中でキャンセルしてよろしいですか？"
-                Dim strret As MsgBoxResult
-                strret = MsgBox(errmsg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MainWin.Text)
-                If strret = MsgBoxResult.Yes Then
+                Dim ret As MsgBoxResult
+                ret = MsgBox(errmsg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MainWin.Text)
+                If ret = MsgBoxResult.Yes Then
                     pbolCopyResult = False
                     Me.Close()
                     Exit Sub
@@ -372,22 +372,22 @@ Public Class CopyWin
                 InstallPathver = ConvMacro(.InstallPath)
 
                 If .RegFlg = 1 Then
-                    ss = InstallPathver & "\" & .Filename
-                    MainWin.InfoLabel.Text = "インストールファイル情報を設定しています(" & i & ") - " & ss
+                    strRegTarget = InstallPathver & "\" & .Filename
+                    MainWin.InfoLabel.Text = "インストールファイル情報を設定しています(" & i & ") - " & strRegTarget
                     ' If LoadFile throws, the error is resumed and asm stays Nothing, so the check
                     ' below also catches files that cannot be loaded.
                     Dim asm As System.Reflection.Assembly = Nothing
-                    asm = System.Reflection.Assembly.LoadFile(ss)
+                    asm = System.Reflection.Assembly.LoadFile(strRegTarget)
                     'アセンブリをロードできない場合の処理
                     If asm Is Nothing Then
-                        MsgBox("アセンブリがロードできません。対象ファイル = " & ss, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, MainWin.Text)
+                        MsgBox("アセンブリがロードできません。対象ファイル = " & strRegTarget, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, MainWin.Text)
                         pbolCopyResult = False
                         Me.Close()
                         Exit Sub
                     End If
                     'アセンブリを登録する
                     If rs.RegisterAssembly(asm, System.Runtime.InteropServices.AssemblyRegistrationFlags.SetCodeBase) = False Then
-                        MsgBox("アセンブリの登録に失敗しました。対象ファイル = " & ss, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, MainWin.Text)
+                        MsgBox("アセンブリの登録に失敗しました。対象ファイル = " & strRegTarget, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, MainWin.Text)
                         pbolCopyResult = False
                         Me.Close()
                         Exit Sub
@@ -399,26 +399,23 @@ Public Class CopyWin
                     If pbolX64Flg = True Then
 
                         '32bit判定プロセスをキックしてtempに書かせる
-                        MainWin.InfoLabel.Text = "インストールファイル情報を設定しています(" & i & ") - 32bit - " & ss
+                        MainWin.InfoLabel.Text = "インストールファイル情報を設定しています(" & i & ") - 32bit - " & strRegTarget
 
                         'セットアッププログラムのフルパスを64→32に変換する
-                        Dim mya As System.Reflection.Assembly
-                        mya = System.Reflection.Assembly.GetExecutingAssembly()
-                        Dim mstr As New Uri(mya.CodeBase)
                         Dim buf1 As String
-                        buf1 = mstr.LocalPath
+                        buf1 = New Uri(System.Reflection.Assembly.GetExecutingAssembly().CodeBase).LocalPath
                         ' This removes the last four characters, assumed to be ".exe". For
                         ' example, C:\Setup\setup.exe becomes C:\Setup\setup_x86.exe.
-                        x86path = buf1.Substring(0, buf1.Length - 4) & "_x86.exe"
+                        strAsmReg = buf1.Substring(0, buf1.Length - 4) & "_x86.exe"
 
                         'ファイルチェック
-                        If pclsFiles.CheckFile(x86path) = False Then
+                        If pclsFiles.CheckFile(strAsmReg) = False Then
                             ' Without the helper, 32-bit registration and the wait for its log are
                             ' skipped for this entry.
                             GoTo NEXTJOBFRK
                         End If
 
-                        pobjMF.ShellEx(x86path, " /asmreg """ & InstallPathver & "\" & .Filename & """", MyFunction.SHEX.shexWSNormal, True, 10000)
+                        pobjMF.ShellEx(strAsmReg, " /asmreg """ & InstallPathver & "\" & .Filename & """", MyFunction.SHEX.shexWSNormal, True, 10000)
 
                         'asmreg.logができるまで待つ
                         Dim timecnt As Integer
@@ -433,7 +430,7 @@ Public Class CopyWin
                                 My.Application.DoEvents()
                                 '指定秒数経過してもファイルがダメならおわり
                                 If System.Environment.TickCount - timecnt > 10000 Then
-                                    Dim ret As MsgBoxResult = MsgBox("32bit用のアセンブリ登録プログラムからの応答がありません。再試行するか、または無視して続行させてください。ファイル = " & ss, MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Question Or MsgBoxStyle.Critical, MainWin.Text)
+                                    Dim ret As MsgBoxResult = MsgBox("32bit用のアセンブリ登録プログラムからの応答がありません。再試行するか、または無視して続行させてください。ファイル = " & strRegTarget, MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Question Or MsgBoxStyle.Critical, MainWin.Text)
                                     If ret = MsgBoxResult.Ignore Then
                                         Exit Do
                                     ElseIf ret = MsgBoxResult.Abort Then
@@ -453,7 +450,7 @@ Public Class CopyWin
                 ElseIf .RegFlg = 2 Then
                     '未登録のCOMコンポーネントがあればCOMコンポーネントを登録
 
-                    ss = InstallPathver & "\" & .Filename
+                    strRegTarget = InstallPathver & "\" & .Filename
                     Dim buffolder As String
                     buffolder = ""
                     systempath = pobjMF.GetSystemFolder
@@ -465,7 +462,7 @@ Public Class CopyWin
                     If pclsFiles.CheckFile(ssRegComp) Then
                         ' /s suppresses regsvr32 dialogs, so a failed registration is not
                         ' reported, and REGCOM is logged regardless.
-                        pobjMF.ShellEx(ssRegComp, " /s " & """" & ss & """", MyFunction.SHEX.shexWSHidden, True, 0)
+                        pobjMF.ShellEx(ssRegComp, " /s " & """" & strRegTarget & """", MyFunction.SHEX.shexWSHidden, True, 0)
                     End If
 
                     '64bit用プロセス起動
@@ -476,7 +473,7 @@ Public Class CopyWin
                     ssRegComp = systempath & "\regsvr32.exe"
                     'regsvr32.exe ファイルチェック
                     If pclsFiles.CheckFile(ssRegComp) Then
-                        pobjMF.ShellEx(ssRegComp, " /s " & """" & ss & """", MyFunction.SHEX.shexWSHidden, True, 0)
+                        pobjMF.ShellEx(ssRegComp, " /s " & """" & strRegTarget & """", MyFunction.SHEX.shexWSHidden, True, 0)
                     End If
 
 
