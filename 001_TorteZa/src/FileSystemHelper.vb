@@ -201,10 +201,8 @@ As Integer
 
     Public Function GetSystemFolder() As String
         On Error Resume Next
-        Dim Fnm As String
 
-        Fnm = System.Environment.GetFolderPath(System.Environment.SpecialFolder.System)
-        Return Fnm
+        Return System.Environment.GetFolderPath(System.Environment.SpecialFolder.System)
 
     End Function
 
@@ -234,7 +232,7 @@ As Integer
 
         ' Any COM or file error jumps to the label, which clears ResultPath and returns False. A
         ' missing ParentPath also falls through to that label.
-        On Error GoTo CREATEMENUTITEME
+        On Error GoTo CREATEMENUITEM
 
         '' シェルオブジェクトが取得できなかった場合脱出
         objWSH = CreateObject("WScript.Shell")
@@ -280,7 +278,7 @@ As Integer
 
         End If
 
-CREATEMENUTITEME:
+CREATEMENUITEM:
         ResultPath = ""
         Return False
     End Function
@@ -445,15 +443,15 @@ DELETEFILE:
         '                    true  - 成功
         '                    false - 失敗
         ' =================================================================
-        Dim Scoure As String
+        Dim Source As String
         Dim Dest As String
 
         On Error Resume Next
-        Scoure = BasePath & "\" & FileName
+        Source = BasePath & "\" & FileName
         Dest = CopyPath & "\" & FileName
         ' Success means Dest exists afterwards. A Dest that already existed counts as success even
         ' when nothing was copied.
-        My.Computer.FileSystem.CopyFile(Scoure, Dest, OverWriteFlg)
+        My.Computer.FileSystem.CopyFile(Source, Dest, OverWriteFlg)
 
         If CheckFile(Dest) = True Then
             Return True
