@@ -546,9 +546,9 @@ L0:
         Dim FindStr As String = ""      '検索文字列
         Dim FindType As Integer = 0     '検索するもの( 1=ApplicationModule 2=Title 3=ClassName)
         Dim ClassName As String = ""
-        ' The process list is scanned ClassLen (2) times, with a 10 ms pause between scans, to
+        ' The process list is scanned RetryCount (2) times, with a 10 ms pause between scans, to
         ' catch a window that appears just after the first scan.
-        Dim ClassLen = 2
+        Dim RetryCount = 2
         Dim ClassRet As Integer = 0
         Dim nowLoop As Integer = 0
 
@@ -598,7 +598,7 @@ L0:
 
             Next
             nowLoop += 1
-            If nowLoop = ClassLen Then
+            If nowLoop = RetryCount Then
                 Exit Do
             End If
             Application.DoEvents()
@@ -626,11 +626,11 @@ L0:
     Public Function IsX64() As Boolean
         On Error Resume Next
 
-        Dim WinSystemDir As String = ""
+        Dim WinFolder As String = ""
         Dim CheckDir As String = ""
 
-        WinSystemDir = GetWindowsFolder()
-        CheckDir = WinSystemDir & "\SysWOW64"
+        WinFolder = GetWindowsFolder()
+        CheckDir = WinFolder & "\SysWOW64"
 
         ' A SysWOW64 folder under the Windows folder exists only on 64-bit Windows.
         If CheckFolder(CheckDir) Then
@@ -645,8 +645,7 @@ L0:
 
         Dim SystemDir = Environment.GetFolderPath(Environment.SpecialFolder.System)
         ' The parent of the system folder, e.g. "C:\Windows\System32" gives "C:\Windows".
-        Dim WinSystemDir = Path.GetDirectoryName(SystemDir)
-        Return WinSystemDir
+        Return Path.GetDirectoryName(SystemDir)
     End Function
 
     ''' <summary>
@@ -745,10 +744,8 @@ L0:
     Public Function GetIcon(FilePath As String, Param As ShellIconFlags) As Icon
         On Error Resume Next
 
-        Dim fname As String = FilePath
-
         Dim shinfo As New SHFILEINFO()
-        Dim hImg As IntPtr = SHGetFileInfo(fname, 0, shinfo, Marshal.SizeOf(shinfo), Param)
+        Dim hImg As IntPtr = SHGetFileInfo(FilePath, 0, shinfo, Marshal.SizeOf(shinfo), Param)
 
         ' A zero return means SHGetFileInfo failed and hIcon is not valid.
         If Not hImg.Equals(IntPtr.Zero) Then
