@@ -107,12 +107,10 @@ Partial Module MainCode
     Public Sub SetSkyDriveFlg()
         Dim i, j As Integer
         Dim strSID() As String = Nothing
-        Dim strSet() As String = Nothing
         Dim strSetFTP() As String = Nothing
         pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_USERS
         pclsREG.SubKey = ""
         i = pclsREG.GetSubkeys(strSID)
-        ReDim strSet(i)
 
         For i = 0 To strSID.Length - 1
             ' S-1-5-21 prefixes ordinary local and domain account SIDs, so built-in service
@@ -377,8 +375,7 @@ NEXTPROC:
                                         strShortCutParams(3), _
                                         True, strShortCutResult)
                 ' The shortcut result is written next to the executable in Shift-JIS.
-                Dim strLogfilename As String = My.Application.Info.DirectoryPath & "\startup.log"
-                pclsFiles.TextFileWrite(strLogfilename, strShortCutResult, False, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
+                pclsFiles.TextFileWrite(My.Application.Info.DirectoryPath & "\startup.log", strShortCutResult, False, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
         End Select
 
     End Sub
@@ -525,7 +522,7 @@ NEXTPROC:
                 .GetSubkeys(strSubkeys)
                 For intI = 0 To strSubkeys.Length - 1
                     .SubKey = UNINSTALLSECTION & "\" & strSubkeys(intI)
-                    .GetValue("UninstallString", "", strUninstallString)
+                    .GetValue(REGKEY_UNINSTALLSTRING, "", strUninstallString)
                     If InStr(1, strUninstallString, pstrSetupLogFilename, CompareMethod.Text) <> 0 Then
                         strAppKey = strSubkeys(intI)
                         Exit For
