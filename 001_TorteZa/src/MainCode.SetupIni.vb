@@ -293,7 +293,7 @@ Partial Module MainCode
             End If
 
             ' The default keeps its placeholder; it is not expanded here.
-            .DefaultPath = pobjINI.GetINI(INISECTION_SETUP, INIKEY_SETUP_DEFPATH, "$(PROGRAMFILES)\" & .AppKey, strFileName)
+            .DefaultPath = pobjINI.GetINI(INISECTION_SETUP, INIKEY_SETUP_DEFPATH, INIMACRO_PROGRAMFILES & "\" & .AppKey, strFileName)
 
             '////Delphi 建ての場合
             '//まず、レジストリにパスを書きこんでいるか皆無なのでレジストリより設定されているか、取得する。
@@ -310,7 +310,7 @@ Partial Module MainCode
                         Dim lngi As Integer = 0
                         Dim lngIsthEntry As Integer = -1
                         Dim struninstallString As String = ""
-                        Dim str As String = ""
+                        Dim strUninstallCmd As String = ""
 
                         '//VB6で作成したアプリケーションの場合
                         pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
@@ -343,7 +343,7 @@ Partial Module MainCode
                             If struninstallString <> "" Then
                                 ' The full command is kept as VB6UninstallCmd before the path is
                                 ' cut out of it.
-                                str = struninstallString
+                                strUninstallCmd = struninstallString
                                 ' Takes the text between the first two quotes. "X.EXE -n
                                 ' ""C:\App\ST6UNST.LOG""" gives "C:\App\ST6UNST.LOG", and the cut
                                 ' at the last backslash leaves "C:\App".
@@ -363,7 +363,7 @@ Partial Module MainCode
                                 ' otherwise the default folder is used.
                                 If pclsFiles.CheckFile(.VB6InstallPath & "\hmpv.dll") Then
                                     .VB6InstallFlg = True
-                                    .VB6UninstallCmd = str
+                                    .VB6UninstallCmd = strUninstallCmd
                                     .InstallPath = .VB6InstallPath
                                 Else
                                     .InstallPath = .DefaultPath
@@ -380,7 +380,7 @@ Partial Module MainCode
                         Dim lngi As Integer = 0
                         Dim lngIsthEntry As Integer = -1
                         Dim struninstallString As String = ""
-                        Dim str As String = ""
+                        Dim strUninstallCmd As String = ""
 
                         '//VB6で作成したアプリケーションの場合
                         pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_LOCAL_MACHINE
@@ -411,7 +411,7 @@ Partial Module MainCode
                         If lngIsthEntry <> -1 Then
                             '//インストール済みの場合の処理
                             If struninstallString <> "" Then
-                                str = struninstallString
+                                strUninstallCmd = struninstallString
                                 lngi = InStr(1, struninstallString, """")
                                 ' With no quote, lngi is 0 and Mid from 1 keeps the whole string.
                                 struninstallString = Mid$(struninstallString, lngi + 1)
@@ -424,7 +424,7 @@ Partial Module MainCode
                                 .VB6InstallPath = Mid$(struninstallString, 1, lngi - 1)
                                 If pclsFiles.CheckFile(.VB6InstallPath & "\hmnetex.dll") Then
                                     .VB6InstallFlg = True
-                                    .VB6UninstallCmd = str
+                                    .VB6UninstallCmd = strUninstallCmd
                                     .InstallPath = .VB6InstallPath
                                 Else
                                     .InstallPath = .DefaultPath
