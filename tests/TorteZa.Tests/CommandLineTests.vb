@@ -2,7 +2,7 @@ Imports Microsoft.Win32
 Imports TorteZa
 
 ''' <summary>
-''' Jobs started by a switch on TorteZa's command line (T8, T10, T11), run as their own process.
+''' Jobs started by a switch on TorteZa's command line, run as their own process.
 ''' </summary>
 Public Class CommandLineTests
     Inherits TorteZaTestBase
@@ -16,7 +16,7 @@ Public Class CommandLineTests
     End Sub
 
     ''' <summary>
-    ''' T8: /asmreg registers the COM classes of an assembly (here TorteZa.exe's own) in HKCR,
+    ''' /asmreg registers the COM classes of an assembly (here TorteZa.exe's own) in HKCR,
     ''' /unasmreg removes them; a file that is no assembly gets the code's own failure line.
     ''' </summary>
     <Fact>
@@ -44,7 +44,7 @@ Public Class CommandLineTests
     End Sub
 
     ''' <summary>
-    ''' T10 then T9: /swsave stores the password; SetSWCode, which /swcode runs, writes it back;
+    ''' /swsave stores the password; SetSWCode, which /swcode runs, writes it back;
     ''' ClearSWData, which the uninstall runs, removes the file and both values.
     ''' </summary>
     <Fact>

@@ -1,7 +1,7 @@
 Imports TorteZa
 
 ''' <summary>
-''' T3/T6: OkKey_Click of the install window, with the folder and options a user would set.
+''' OkKey_Click of the install window, with the folder and options a user would set.
 ''' </summary>
 Public Class InstallTests
     Inherits TorteZaTestBase
@@ -109,7 +109,7 @@ Public Class InstallTests
     End Sub
 
     ''' <summary>
-    ''' T5/T6: CopyWin on a folder that already holds readme.txt (CopyFlg 0); the user picks
+    ''' CopyWin on a folder that already holds readme.txt (CopyFlg 0); the user picks
     ''' バックアップ in OverWriteWin.
     ''' </summary>
     <Fact>

@@ -23,10 +23,10 @@ Public MustInherit Class TorteZaTestBase
         pstrRunPath = PackageFolder
         pstrSetupIniFilename = "setup.ini"
         psttSetup = New MainCode.SetupIni()
-        ReDim psttSetup.Files(1000)
-        ReDim psttSetup.Regs(1000)
-        ReDim psttSetup.RemoveRegs(1000)
-        ReDim psttSetup.MenuItem(1000)
+        ReDim psttSetup.Files(MAXSETUPFILES)
+        ReDim psttSetup.Regs(MAXSETUPFILES)
+        ReDim psttSetup.RemoveRegs(MAXSETUPFILES)
+        ReDim psttSetup.MenuItem(MAXSETUPFILES)
     End Sub
 
     Protected Sub WriteSetupIni(ByVal Text As String)

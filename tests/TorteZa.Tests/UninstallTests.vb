@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 Imports TorteZa
 
 ''' <summary>
-''' The log replayed backwards: T7 by OkKey2_Click of the uninstall window, and the rollback of a
+''' The log replayed backwards: the uninstall by OkKey2_Click of the uninstall window, and the rollback of a
 ''' failed copy by EndSetup(2). Both restore a backed-up file and remove what the log names.
 ''' </summary>
 Public Class UninstallTests
@@ -64,7 +64,7 @@ Public Class UninstallTests
     End Sub
 
     ''' <summary>
-    ''' T7 of 秀丸リマインダ as a user runs it: the UninstallString starts the TorteZa.exe in the
+    ''' The uninstall of 秀丸リマインダ as a user runs it: the UninstallString starts the TorteZa.exe in the
     ''' install folder, which has no config or Win32 stand-in beside it, and the uninstall button
     ''' of the window it opens is clicked, on an X display of the test's own.
     ''' </summary>
