@@ -239,10 +239,10 @@ Public Class clsTuruKame
             ' ダイアログを閉じる
             If lngHTAddr <> 0 Then
                 ' The dialog is brought to the front and pending messages are pumped before
-                ' WM_CLOSE (&H10) is sent.
+                ' WM_CLOSE is sent.
                 SetForegroundWindow(lngHTAddr)
                 Windows.Forms.Application.DoEvents()
-                SendMessage(lngHTAddr, &H10, 0, 0)
+                SendMessage(lngHTAddr, WM_CLOSE, 0, 0)
 
             End If
 
@@ -264,7 +264,7 @@ Public Class clsTuruKame
                     ' OKボタン押して、リターンする
                     SetForegroundWindow(lngDMDaddr)
                     Windows.Forms.Application.DoEvents()
-                    SendMessage(lngDMDaddr, &H10, 0, 0)
+                    SendMessage(lngDMDaddr, WM_CLOSE, 0, 0)
 
                     ' Return at once after closing the command-line error dialog. Other "秀丸メール"
                     ' dialogs are closed and the loop goes on.
@@ -274,7 +274,7 @@ Public Class clsTuruKame
 
                 SetForegroundWindow(lngDMDaddr)
                 Windows.Forms.Application.DoEvents()
-                SendMessage(lngDMDaddr, &H10, 0, 0)
+                SendMessage(lngDMDaddr, WM_CLOSE, 0, 0)
 
             End If
 
