@@ -51,7 +51,7 @@ Public Class MainWin
     End Sub
 
     ''' <summary>
-    ''' Runs the reminders that are due (H3): outside the run window nothing runs; each active
+    ''' Runs the reminders that are due: outside the run window nothing runs; each active
     ''' reminder whose next run date has come goes to the mail client, or is skipped when it is
     ''' overdue past the skip minutes; a failed run is retried after RetryTimeOpt seconds until
     ''' CheckRetry gives up. Reminders with pre-run days also run once a day before their date.
