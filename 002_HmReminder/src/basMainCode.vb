@@ -1294,7 +1294,7 @@ TRYNEXT:
                     If .AttachFile.Contains(";") Then
                         strListTemp = Split(.AttachFile, ";")
                         For i = 0 To strListTemp.Length - 1
-                            strFN = CStr(strListTemp(i))
+                            strFN = strListTemp(i)
                             If strFN <> "" And pclsFS.CheckFile(strFN) = False Then
                                 If MsgBox("指定されている複数の添付ファイルの中に存在しないファイルがあります。かまわずに続行しますか？" & vbNewLine & _
                                           "見つからない添付ファイル = " & strFN & vbNewLine, _

@@ -205,7 +205,7 @@ Public Class clsTuruKame
 
         ' EnumChildWindows callback. Returning False stops the enumeration at the first matching
         ' child. True continues it.
-        Dim strWTitle As String = GetWindowTitle(CType(DlgHandle.ToInt32(), Integer))
+        Dim strWTitle As String = GetWindowTitle(DlgHandle.ToInt32())
 
         If strWTitle = "" Then
             Return True
