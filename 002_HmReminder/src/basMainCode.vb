@@ -631,7 +631,6 @@ Module basMainCode
         Dim strB As String
         Dim lngB As Integer
         Dim strnew As String
-        Dim strexist As String
         Dim firstfilename As String
         dateBuf = CDate(pclsFS.GetFileInfo(pstrRemFilename, GFIII.LastWriteTime))
         strB = pclsMF.Format2(dateBuf, "yyyyMMddHHmmss")
@@ -1446,10 +1445,8 @@ ERR_TRAP:
     ''' Shift-JIS on every call; without it, only weekends count.
     ''' </summary>
     Public Function CheckHoliday(ByVal DateX As Date) As Boolean
-        Dim ArrBuf() As String
         Dim strBuf As String = ""
         Dim strBuf2 As String
-        Dim FirstPos As Integer
         Dim strDateY As String
 
         strBuf = pclsMF.Format2(DateX, "yyyy/MM/dd") & " "
