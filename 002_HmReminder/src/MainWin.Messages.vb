@@ -136,7 +136,7 @@ Partial Public Class MainWin
 
     ''' <summary>
     ''' Before a suspend: with PowerOpt, the wake timer is set ResumeTimeOpt seconds before the
-    ''' earliest active reminder, which is kept in pdateRunRem / pdateRunRemID.
+    ''' earliest active reminder, which is kept in pdateRunRem / pstrRunRemID.
     ''' </summary>
     Private Sub SuspendPower()
         Dim i As Integer
@@ -152,7 +152,7 @@ Partial Public Class MainWin
                 If CheckRemState(.RemID) AndAlso IsDate(.NextRunDate) Then
                     If pdateRunRem = Nothing OrElse CDate(.NextRunDate) < pdateRunRem Then
                         pdateRunRem = CDate(.NextRunDate)
-                        pdateRunRemID = .RemID
+                        pstrRunRemID = .RemID
                     End If
                 End If
             End With

@@ -157,7 +157,7 @@ Module basMainCode
     Public pstrRemFilename As String
     Public pintNetworkInfo As Integer = -1
     Public pdateRunRem As Date = Nothing
-    Public pdateRunRemID As String = ""
+    Public pstrRunRemID As String = ""
     Public pdateSetTimeDate As Date = Nothing
     Public pdateResumeTimeDate As Date = Nothing
     Public pdateRemFileDate As Date
