@@ -106,14 +106,14 @@ Public Class clsVersion
                 ' A URL given as FileName opens through the shell's default handler. The call does
                 ' not wait and the PID is ignored.
                 ShellEx(strCLine, "", SHEX.shexWSNormal, False, 0)
-                Return 1
+                Return CHECKRET.checkNewVersionExists
 
             Case DialogResult.Cancel
                 SetForegroundWindow(pclsSYS.GetDesktopHandle)
-                Return 2
+                Return CHECKRET.continuation
 
             Case Else
-                Return 0
+                Return CHECKRET.checkError
 
         End Select
 
