@@ -182,8 +182,8 @@ Public Class clsVersion
     ''' <returns>0:ファイルが存在しない｜ｴﾗｰ発生 / 0以外：起動したPID</returns>
     Private Function ShellEx(ByVal Filename As String, ByVal CLine As String, ByVal WindowStyle As SHEX, ByVal WaitFlg As Boolean, ByVal WaitTime As Integer) As Integer
 
-        Dim prType As System.Diagnostics.Process = New System.Diagnostics.Process()
-        Dim ps As System.Diagnostics.ProcessStartInfo = prType.StartInfo
+        Dim objProcess As System.Diagnostics.Process = New System.Diagnostics.Process()
+        Dim ps As System.Diagnostics.ProcessStartInfo = objProcess.StartInfo
         ' A failed start (no program for the URL) gives 0, as the summary says.
         On Error GoTo ERR_SHELL
 
@@ -194,9 +194,9 @@ Public Class clsVersion
         ps.WindowStyle = CType(WindowStyle, System.Diagnostics.ProcessWindowStyle)
         ' Process.Start returns Nothing when no new process is started, for example when an
         ' existing one is reused. That case gives 0.
-        prType = System.Diagnostics.Process.Start(prType.StartInfo)
+        objProcess = System.Diagnostics.Process.Start(objProcess.StartInfo)
 
-        If prType Is Nothing Then
+        If objProcess Is Nothing Then
             Return 0
         End If
 
@@ -204,15 +204,15 @@ Public Class clsVersion
 
             ' 0 waits without a limit. Any other value is a timeout in milliseconds.
             If WaitTime = 0 Then
-                prType.WaitForExit()
+                objProcess.WaitForExit()
             Else
-                prType.WaitForExit(WaitTime)
+                objProcess.WaitForExit(WaitTime)
             End If
 
         End If
 
-        ShellEx = prType.Id
-        prType.Dispose()
+        ShellEx = objProcess.Id
+        objProcess.Dispose()
         Exit Function
 ERR_SHELL:
         Return 0
