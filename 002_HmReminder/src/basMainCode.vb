@@ -937,8 +937,6 @@ Module basMainCode
     Public Function CheckTKRun() As Boolean
         Dim lngBuf As Integer
         Dim lngPopup As Integer
-        Dim strBuf As String
-        Dim strBuf2 As String
         lngBuf = FindWindow("TurukameFrame", Nothing)
         If lngBuf Then
             '秀丸メールが起動している
@@ -948,10 +946,7 @@ Module basMainCode
             ElseIf lngPopup = lngBuf Then
                 CheckTKRun = False
             Else
-                strBuf = "#32770"
-                strBuf2 = "秀丸メール - 受信の通知"
-
-                lngBuf = FindWindow(strBuf, strBuf2)
+                lngBuf = FindWindow("#32770", "秀丸メール - 受信の通知")
                 If lngBuf Then
                     '秀丸メールが起動している  (なにかダイアログ表示中）
                     '送信中ではないと予測
