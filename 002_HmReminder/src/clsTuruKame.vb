@@ -101,7 +101,7 @@ Public Class clsTuruKame
     ''' </summary>
     Public Function AppPath() As String
 
-        Dim strKey As String = ""
+        Dim strBuf As String = ""
 
         AppPath = ""
 
@@ -109,8 +109,8 @@ Public Class clsTuruKame
         ' default covers a missing value or key, so both cases return "".
         pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
         pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
-        pclsREG.GetValue("TuruKameDir", "", strKey)
-        AppPath = strKey
+        pclsREG.GetValue("TuruKameDir", "", strBuf)
+        AppPath = strBuf
         If AppPath = "" Then
 
             Return ""
