@@ -157,7 +157,7 @@ Module basMainCode
     Public pstrRemFilename As String
     Public pintNetworkInfo As Integer = -1
     Public pdateRunRem As Date = Nothing
-    Public pdateRunRemID As String = ""
+    Public pstrRunRemID As String = ""
     Public pdateSetTimeDate As Date = Nothing
     Public pdateResumeTimeDate As Date = Nothing
     Public pdateRemFileDate As Date
@@ -631,7 +631,6 @@ Module basMainCode
         Dim strB As String
         Dim lngB As Integer
         Dim strnew As String
-        Dim strexist As String
         Dim firstfilename As String
         dateBuf = CDate(pclsFS.GetFileInfo(pstrRemFilename, GFIII.LastWriteTime))
         strB = pclsMF.Format2(dateBuf, "yyyyMMddHHmmss")
@@ -938,8 +937,6 @@ Module basMainCode
     Public Function CheckTKRun() As Boolean
         Dim lngBuf As Integer
         Dim lngPopup As Integer
-        Dim strBuf As String
-        Dim strBuf2 As String
         lngBuf = FindWindow("TurukameFrame", Nothing)
         If lngBuf Then
             '秀丸メールが起動している
@@ -949,10 +946,7 @@ Module basMainCode
             ElseIf lngPopup = lngBuf Then
                 CheckTKRun = False
             Else
-                strBuf = "#32770"
-                strBuf2 = "秀丸メール - 受信の通知"
-
-                lngBuf = FindWindow(strBuf, strBuf2)
+                lngBuf = FindWindow("#32770", "秀丸メール - 受信の通知")
                 If lngBuf Then
                     '秀丸メールが起動している  (なにかダイアログ表示中）
                     '送信中ではないと予測
@@ -1294,7 +1288,7 @@ TRYNEXT:
                     If .AttachFile.Contains(";") Then
                         strListTemp = Split(.AttachFile, ";")
                         For i = 0 To strListTemp.Length - 1
-                            strFN = CStr(strListTemp(i))
+                            strFN = strListTemp(i)
                             If strFN <> "" And pclsFS.CheckFile(strFN) = False Then
                                 If MsgBox("指定されている複数の添付ファイルの中に存在しないファイルがあります。かまわずに続行しますか？" & vbNewLine & _
                                           "見つからない添付ファイル = " & strFN & vbNewLine, _
@@ -1446,10 +1440,8 @@ ERR_TRAP:
     ''' Shift-JIS on every call; without it, only weekends count.
     ''' </summary>
     Public Function CheckHoliday(ByVal DateX As Date) As Boolean
-        Dim ArrBuf() As String
         Dim strBuf As String = ""
         Dim strBuf2 As String
-        Dim FirstPos As Integer
         Dim strDateY As String
 
         strBuf = pclsMF.Format2(DateX, "yyyy/MM/dd") & " "
