@@ -159,7 +159,6 @@ Public Class MyFunction
     ''' </summary>
     Public Function ShellEx2(ByVal Filename As String, ByVal CLine As String, ByVal WindowStyle As SHEX) As Process
         Dim P As New Process
-        Dim PS As ProcessStartInfo
 
         With P.StartInfo
             .FileName = Filename
@@ -202,7 +201,6 @@ L1:
 
         Dim countB_ZERO As Integer        'ジャッジ用
         Dim countB_ZERO_k As Integer      'ジャッジ用
-        Dim countB_Ascii As Integer       'ジャッジ用
         Dim count_sjis As Integer = 0     'ジャッジ用
         Dim count_euc As Integer = 0      'ジャッジ用
         Dim count_utf8 As Integer = 0     'ジャッジ用
@@ -492,10 +490,8 @@ L1:
     ''' </summary>
     Public Function GetMWeekIndex(ByVal ADate As Date) As Integer
         Dim P_Day As Integer
-        Dim P_WeekDay As Integer
 
         P_Day = ADate.Day
-        P_WeekDay = Weekday(ADate, FirstDayOfWeek.Sunday)
 
         If P_Day / 7 <= 1 Then
             Return 1
@@ -815,14 +811,11 @@ L1:
         On Error GoTo Err
         Dim PPoint As Point
         Dim CPoint As Point
-        Dim TopControl As Control
-        Dim Form As Form
 
         ' マウスがコントロールに乗っているかチェックする
         Dim P As Point = System.Windows.Forms.Control.MousePosition ' マウスのスクリーン座標
 
         CPoint = AControl.PointToClient(P) ' マウス座標をコントロール座標へ
-        Dim AA = AControl.Size
         If AControl.ClientRectangle.Contains(CPoint) Then ' マウスがコントロールに乗っているか??
             ' マウスがコントロールに良る場合、マウスの位置にポップアップを表示する
             Help.ShowPopup(AControl, HelpString, P)
@@ -1388,9 +1381,6 @@ eL1:
         Dim FVI As FileVersionInfo
         FVI = FVI.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
-        Dim Pos As Integer
-        Dim WStr As String
-
         Select Case InfoIndex
             Case GMFI.gmfiVerMajor
                 Return (FVI.FileMajorPart)
@@ -1407,12 +1397,12 @@ eL1:
             Case GMFI.gmfiPath
                 Dim PathName As String
                 Dim ShortPathName As String
-                Dim pos2 As Integer
+                Dim Pos As Integer
 
                 PathName = FVI.FileName
-                pos2 = InStrRev(PathName, "\")
+                Pos = InStrRev(PathName, "\")
                 ' Strips the file name, leaving the folder without a trailing backslash.
-                ShortPathName = Left(PathName, pos2 - 1)
+                ShortPathName = Left(PathName, Pos - 1)
                 Return (ShortPathName)
             Case GMFI.gmfiFullVersion
                 ' Minor and build are joined with no separator. For example, version 1.2.3 gives
