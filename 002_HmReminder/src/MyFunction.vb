@@ -348,12 +348,12 @@ L1:
         End If
     End Function
     Public Function CheckTaskBarTopMost(ByVal TBHwnd As Integer) As Boolean
-        Dim Dummy As Long
-        Dim Dummy2 As Long
-        Dummy = GetWindowLong(TBHwnd, GWL_EXSTYLE)
+        Dim WindowExStyle As Long
+        Dim TopMostBit As Long
+        WindowExStyle = GetWindowLong(TBHwnd, GWL_EXSTYLE)
         ' Tests the WS_EX_TOPMOST bit of the window's extended style.
-        Dummy2 = Dummy And WS_EX_TOPMOST
-        If Dummy2 = 0 Then
+        TopMostBit = WindowExStyle And WS_EX_TOPMOST
+        If TopMostBit = 0 Then
             Return False
         Else
             Return True
@@ -472,12 +472,12 @@ L1:
         Return (AtomID)
     End Function
     Public Function DeleteAtomID(ByVal AtomID As Integer) As Boolean
-        Dim Err As Integer
+        Dim Ret As Integer
 
-        Err = GlobalDeleteAtom(AtomID)
+        Ret = GlobalDeleteAtom(AtomID)
         ' GlobalDeleteAtom returns 0 on success, so the test is reversed compared with the other
         ' Win32 wrappers here.
-        If Err = 0 Then
+        If Ret = 0 Then
             Return True
         Else
             Return False
@@ -608,8 +608,8 @@ L1:
         If WSH Is Nothing Then
             Return (False)
         End If
-        Dim StartupFolder As String = WSH.SpecialFolders.Item("Desktop")
-        With WSH.CreateShortcut(StartupFolder & "\" & ShortcutTitle & ".lnk")  'ショートカット名を指定
+        Dim DesktopFolder As String = WSH.SpecialFolders.Item("Desktop")
+        With WSH.CreateShortcut(DesktopFolder & "\" & ShortcutTitle & ".lnk")  'ショートカット名を指定
             .TargetPath = AppPath   'リンク先（実行ファイル）を指定
             .Arguments = AppCommand   '実行時の引数を指定
             .Hotkey = ShortcutKey    'ホットキーを指定（任意）
@@ -620,7 +620,7 @@ L1:
         End With
         WSH = Nothing
 
-        ResultPath = StartupFolder & "\" & ShortcutTitle & ".lnk"
+        ResultPath = DesktopFolder & "\" & ShortcutTitle & ".lnk"
 
         Return (True)
 
@@ -937,16 +937,15 @@ Err:
         Return Ret
     End Function
     Public Function MakeHTMLHelpCmdLine(ByVal HTMLHelpFileName As String, Optional ByRef HelpID As String = "") As String
-        Dim CmdLine As String = HTMLHelpFileName
         Dim Ret As String
 
         If HelpID <> "" Then
             ' Builds an hh.exe command that opens the topic html/<HelpID>.html inside the compiled
             ' help file.
-            Ret = "hh.exe mk:@MSITStore:" & CmdLine & "::/html/" & HelpID & ".html"
+            Ret = "hh.exe mk:@MSITStore:" & HTMLHelpFileName & "::/html/" & HelpID & ".html"
 
         Else
-            Ret = "hh.exe mk:@MSITStore:" & CmdLine
+            Ret = "hh.exe mk:@MSITStore:" & HTMLHelpFileName
         End If
 
         Return Ret
@@ -984,18 +983,18 @@ Err:
     End Function
     Public Function GetWindowHwnd(ByRef StartHwnd As Integer, ByRef WindowText As String) As Integer
         On Error Resume Next
-        Dim Dummy As String
+        Dim TitleBuf As String
         Dim Hwnd As Integer
 
         ' Only direct children of StartHwnd are searched, in z-order.
         Hwnd = GetWindow(StartHwnd, GW_CHILD)
         Do While Hwnd <> 0
-            Dummy = Space(256)
-            Call GetWindowText(Hwnd, Dummy, 255)
+            TitleBuf = Space(256)
+            Call GetWindowText(Hwnd, TitleBuf, 255)
 
             ' The buffer is space-filled, so this is a prefix match on the title. An empty
             ' WindowText matches the first child found.
-            If WindowText = Left$(Dummy, Len(WindowText)) Then
+            If WindowText = Left$(TitleBuf, Len(WindowText)) Then
                 Return (Hwnd)
             End If
 
