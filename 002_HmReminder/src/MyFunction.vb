@@ -426,31 +426,28 @@ L1:
     ''' 1-7 registers the key with no modifier. ConvKeyCodeToText reads the same code.
     ''' </summary>
     Public Function SetHotKey(ByVal HWnd As IntPtr, ByVal HotKeyID As Integer, ByVal MaskKeyCode As Integer, ByVal KeyCode As Integer) As Boolean
-        Dim Key1 As Integer
-        Dim Key2 As Integer = 0
-
-        Key1 = CInt(KeyCode)
+        Dim Modifiers As Integer = 0
 
         Select Case MaskKeyCode
             Case 1
-                Key2 = MOD_SHIFT
+                Modifiers = MOD_SHIFT
             Case 2
-                Key2 = MOD_CONTROL
+                Modifiers = MOD_CONTROL
             Case 3
-                Key2 = MOD_CONTROL + MOD_SHIFT
+                Modifiers = MOD_CONTROL + MOD_SHIFT
             Case 4
-                Key2 = MOD_ALT
+                Modifiers = MOD_ALT
             Case 5
-                Key2 = MOD_ALT + MOD_CONTROL
+                Modifiers = MOD_ALT + MOD_CONTROL
             Case 6
-                Key2 = MOD_ALT + MOD_SHIFT
+                Modifiers = MOD_ALT + MOD_SHIFT
             Case 7
-                Key2 = MOD_ALT + MOD_CONTROL + MOD_SHIFT
+                Modifiers = MOD_ALT + MOD_CONTROL + MOD_SHIFT
         End Select
 
         ' RegisterHotKey returns nonzero on success. It fails when the same key combination is
         ' already registered.
-        If RegisterHotKey(HWnd, HotKeyID, Key2, Key1) Then
+        If RegisterHotKey(HWnd, HotKeyID, Modifiers, KeyCode) Then
             Return True
         Else
             Return False
@@ -835,19 +832,19 @@ Err:
     Public Function ConvKeyCodeToText(ByVal KeyCode As Integer, ByVal ShiftCode As Integer) As String
         Dim Ret As String
         Select Case ShiftCode
-            Case 1 * 1
+            Case 1
                 Ret = "Shift+"
-            Case 2 * 1
+            Case 2
                 Ret = "Ctrl+"
-            Case 3 * 1
+            Case 3
                 Ret = "Ctrl+Shift+"
-            Case 4 * 1
+            Case 4
                 Ret = "Alt+"
-            Case 5 * 1
+            Case 5
                 Ret = "Ctrl+Alt+"
-            Case 6 * 1
+            Case 6
                 Ret = "Alt+Shift+"
-            Case 7 * 1
+            Case 7
                 Ret = "Ctrl+Alt+Shift+"
             Case Else
                 Ret = ""
@@ -1306,8 +1303,7 @@ eL1:
 
     Public Property ErrorFileName() As String
         Get
-            Dim Ret As String = mstrErrorFileName
-            Return Ret
+            Return mstrErrorFileName
         End Get
         Set(ByVal NewValue As String)
             mstrErrorFileName = NewValue
@@ -1378,7 +1374,7 @@ eL1:
     Public Function GetMyFileInfo(ByVal InfoIndex As GMFI) As String
         On Error Resume Next
         Dim FVI As FileVersionInfo
-        FVI = FVI.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
+        FVI = FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
         Select Case InfoIndex
             Case GMFI.gmfiVerMajor
