@@ -544,10 +544,10 @@ L0:
 
     Public Function ShellEx2(ByVal Filename As String, ByVal CLine As String, ByVal WindowStyle As SHEX) As Process
 
-        Dim Process1 As New Process()
+        Dim NewProcess As New Process()
         Dim Psi As ProcessStartInfo
 
-        Psi = Process1.StartInfo
+        Psi = NewProcess.StartInfo
         '実行するファイルのパスを指定する
         Psi.FileName = Filename
         Psi.Arguments = CLine
@@ -566,10 +566,10 @@ L0:
         ' Process.Start can return Nothing when no new process is started. HasExited then raises
         ' an error, which also lands at L0. A process that has already exited by this check is
         ' reported as Nothing too.
-        Process1 = Process.Start(Process1.StartInfo)
+        NewProcess = Process.Start(NewProcess.StartInfo)
 
-        If Process1.HasExited = False Then
-            Return Process1
+        If NewProcess.HasExited = False Then
+            Return NewProcess
         End If
 
 L0:
@@ -614,22 +614,19 @@ L0:
 
     Public Function BytesToString(ByVal BaseBuf() As Byte, ByVal Code As STRINGENCODETYPE) As String
 
-        Dim sjisEnc As System.Text.Encoding
-        sjisEnc = System.Text.Encoding.GetEncoding(Code)
+        Dim Enc As System.Text.Encoding
+        Enc = System.Text.Encoding.GetEncoding(Code)
 
-        Dim Temp As String = ""
-        Temp = sjisEnc.GetString(BaseBuf)
-
-        Return Temp
+        Return Enc.GetString(BaseBuf)
 
     End Function
 
     Public Function StringToBytes(ByVal BaseString As String, ByVal Code As STRINGENCODETYPE) As Byte()
 
-        Dim sjisEnc As System.Text.Encoding
-        sjisEnc = System.Text.Encoding.GetEncoding(Code)
+        Dim Enc As System.Text.Encoding
+        Enc = System.Text.Encoding.GetEncoding(Code)
 
-        Return sjisEnc.GetBytes(BaseString)
+        Return Enc.GetBytes(BaseString)
 
     End Function
 
@@ -955,11 +952,10 @@ L0:
 
         On Error Resume Next
 
-        Dim Path As String = FilePath
         Dim Sfiw As New SHFILEINFO
         Dim Ret As IntPtr
 
-        Ret = SHGetFileInfo(Path, 0, Sfiw, Marshal.SizeOf(Sfiw), Param)
+        Ret = SHGetFileInfo(FilePath, 0, Sfiw, Marshal.SizeOf(Sfiw), Param)
 
         ' A zero return means SHGetFileInfo failed, and Nothing is returned.
         If Not (Ret.Equals(IntPtr.Zero)) Then
@@ -1010,12 +1006,12 @@ L0:
     '-----------------------------------------------------------------------------------'
     Public Function ShellEx(ByVal Filename As String, ByVal CLine As String, ByVal WindowStyle As SHEX, ByVal WaitFlg As Boolean, ByVal WaitTime As Integer) As Integer
 
-        Dim Process1 As New Process()
+        Dim NewProcess As New Process()
         Dim Psi As ProcessStartInfo
 
         Try
 
-            Psi = Process1.StartInfo
+            Psi = NewProcess.StartInfo
 
             '実行するファイルのパスを指定する'
             Psi.FileName = Filename
@@ -1028,11 +1024,11 @@ L0:
             ' Set WindowStyle property to enum.'
             Psi.WindowStyle = WindowStyle
 
-            Process1 = Process.Start(Process1.StartInfo)
+            NewProcess = Process.Start(NewProcess.StartInfo)
 
             ' Process.Start returns Nothing when no new process is started, for example when an
             ' existing one is reused.
-            If Process1 Is Nothing Then
+            If NewProcess Is Nothing Then
                 Return 0
             End If
 
@@ -1040,14 +1036,14 @@ L0:
                 ' WaitTime 0 waits with no limit; any other value is in milliseconds. Once it runs
                 ' out, the Id is returned while the process may still be running.
                 If WaitTime = 0 Then
-                    Process1.WaitForExit()
+                    NewProcess.WaitForExit()
                 Else
-                    Process1.WaitForExit(WaitTime)
+                    NewProcess.WaitForExit(WaitTime)
                 End If
             End If
 
             'ExitCodeで終了コードを取得する場合は、プロセスが終了していないとExceptionが発生する。'
-            Return Process1.Id
+            Return NewProcess.Id
 
         Catch ex As Exception
             Return 0
@@ -1083,7 +1079,7 @@ L0:
             System.Reflection.Assembly.GetExecutingAssembly().Location)
 
         'パスは最後の\があったら切る
-        Dim TargetMark As String
+        Dim TargetPath As String
         Dim TargetIndex As Integer
 
         Select Case InfoIndex
@@ -1101,11 +1097,11 @@ L0:
             Case GMFI.gmfiFileName
                 Return VerInfo.FileName
             Case GMFI.gmfiPath
-                TargetMark = VerInfo.FileName
+                TargetPath = VerInfo.FileName
                 ' Cuts at the last backslash, e.g. "C:\App\Tool.exe" → "C:\App".
-                TargetIndex = (InStrRev(TargetMark, "\"))
-                TargetMark = Left(TargetMark, TargetIndex - 1)
-                Return TargetMark
+                TargetIndex = (InStrRev(TargetPath, "\"))
+                TargetPath = Left(TargetPath, TargetIndex - 1)
+                Return TargetPath
             Case GMFI.gmfiFullVersion
                 Return VerInfo.FileMajorPart & "." & VerInfo.FileMinorPart & "." & VerInfo.FileBuildPart
             Case GMFI.gmfiFullVersion2
