@@ -70,51 +70,51 @@ Public Class clsControl
     '# 処理説明  : ツリービューの全ノードを取得
     '# 戻り値    : ノード数
     '###############################################################################
-    Public Function GetTreeViewAllNodes(ATreeView As System.Windows.Forms.TreeView, ByRef NodeNames As System.Windows.Forms.TreeNode()) As Integer
+    Public Function GetTreeViewAllNodes(ATreeView As System.Windows.Forms.TreeView, ByRef NodeArray As System.Windows.Forms.TreeNode()) As Integer
         Dim node As System.Windows.Forms.TreeNode
 
-        ' The fill restarts at slot 0 on every call. The count returned is NodeNames.Length, so an
+        ' The fill restarts at slot 0 on every call. The count returned is NodeArray.Length, so an
         ' array passed in that is longer than the tree keeps its extra slots in the count.
         mintNodeIndex = 0
 
         '各ノードについて表示
         For Each node In ATreeView.Nodes
-            PrintRecursive(node, NodeNames)
+            AddNodeRecursive(node, NodeArray)
         Next node
 
-        If NodeNames Is Nothing Then
+        If NodeArray Is Nothing Then
             GetTreeViewAllNodes = 0
         Else
-            GetTreeViewAllNodes = NodeNames.Length()
+            GetTreeViewAllNodes = NodeArray.Length()
         End If
     End Function
 
     '###############################################################################
-    '# 関数名    : PrintRecursive
+    '# 関数名    : AddNodeRecursive
     '# 処理説明  : ノードとその子ノードを再帰的に配列へ格納
     '# 戻り値    : なし
     '###############################################################################
-    Private Sub PrintRecursive(
+    Private Sub AddNodeRecursive(
         ByVal n As System.Windows.Forms.TreeNode,
-        ByRef NodeNames As System.Windows.Forms.TreeNode())
+        ByRef NodeArray As System.Windows.Forms.TreeNode())
         Dim aNode As System.Windows.Forms.TreeNode
-        If NodeNames Is Nothing Then
+        If NodeArray Is Nothing Then
 
             ' The array grows by one slot per node. When the caller passes Nothing, it ends
             ' exactly as long as the number of nodes.
-            ReDim Preserve NodeNames(mintNodeIndex)
+            ReDim Preserve NodeArray(mintNodeIndex)
         Else
-            If NodeNames.Length <= mintNodeIndex Then
-                ReDim Preserve NodeNames(mintNodeIndex)
+            If NodeArray.Length <= mintNodeIndex Then
+                ReDim Preserve NodeArray(mintNodeIndex)
             End If
         End If
         ' Nodes are stored parent first, then each subtree in order, for every root in turn.
-        NodeNames(mintNodeIndex) = n
+        NodeArray(mintNodeIndex) = n
 
         mintNodeIndex = mintNodeIndex + 1
 
         For Each aNode In n.Nodes
-            PrintRecursive(aNode, NodeNames)
+            AddNodeRecursive(aNode, NodeArray)
         Next aNode
     End Sub
 
