@@ -71,23 +71,22 @@ Public Class clsFileSystem
 
     Public Function GetFileList(ParentFolder As String, FileExt As String) As String()
         Dim strTemp As String = ""
-        Dim sMessageList() As String = New String() {}
+        Dim sFileList() As String = New String() {}
         Dim l As Integer = 0
 
         ' Each match adds one slot, so two matches give a length of 2. No matches give an empty
         ' array.
         l = 1
         For Each strTemp In My.Computer.FileSystem.GetFiles(ParentFolder, FileIO.SearchOption.SearchTopLevelOnly, FileExt)
-            ReDim Preserve sMessageList(l - 1)
-            sMessageList(l - 1) = strTemp
+            ReDim Preserve sFileList(l - 1)
+            sFileList(l - 1) = strTemp
             l = l + 1
         Next
-        GetFileList = sMessageList
+        GetFileList = sFileList
     End Function
 
     Public Function CheckFileCode(Filename As String) As System.Text.Encoding
         Dim by() As Byte = New Byte() {}
-        Dim enc As System.Text.Encoding
         On Error Resume Next
         ' If the read fails, by stays empty, so an unreadable file gets code page 932 just like an
         ' empty one.
@@ -95,8 +94,7 @@ Public Class clsFileSystem
         If by.Length = 0 Then
             CheckFileCode = System.Text.Encoding.GetEncoding(932)
         Else
-            enc = MyFunction.GetCode(by)
-            CheckFileCode = enc
+            CheckFileCode = MyFunction.GetCode(by)
         End If
     End Function
 
@@ -156,7 +154,7 @@ Public Class clsFileSystem
 
         ' A Nothing target together with MOVEFILE_DELAY_UNTIL_REBOOT asks Windows to delete the
         ' file at the next restart.
-        lResult = CInt(MoveFileEx(Filename, sFilename, MOVEFILE_DELAY_UNTIL_REBOOT))
+        lResult = MoveFileEx(Filename, sFilename, MOVEFILE_DELAY_UNTIL_REBOOT)
 
         ' MoveFileEx returns nonzero when the request is recorded.
         If lResult <> 0 Then
@@ -410,7 +408,6 @@ err_handle:
         On Error Resume Next
         Dim di As System.IO.DriveInfo
         Dim sDrive As String = ""
-        Dim lFileSize As Integer = 0
 
         sDrive = DriveName
         ' Only the first character is kept, so "C:\" becomes "C".
@@ -423,8 +420,7 @@ err_handle:
 
         ' TotalFreeSpace ignores per-user quotas. Bytes are converted to MB and rounded:
         ' 5368709120 bytes gives 5120. Any error returns 0.
-        lFileSize = CInt((di.TotalFreeSpace / 1024 / 1024))
-        GetDriveFreeSpace = lFileSize
+        GetDriveFreeSpace = CInt((di.TotalFreeSpace / 1024 / 1024))
 
     End Function
 
