@@ -159,7 +159,6 @@ Public Class MyFunction
     ''' </summary>
     Public Function ShellEx2(ByVal Filename As String, ByVal CLine As String, ByVal WindowStyle As SHEX) As Process
         Dim P As New Process
-        Dim PS As ProcessStartInfo
 
         With P.StartInfo
             .FileName = Filename
@@ -202,7 +201,6 @@ L1:
 
         Dim countB_ZERO As Integer        'ジャッジ用
         Dim countB_ZERO_k As Integer      'ジャッジ用
-        Dim countB_Ascii As Integer       'ジャッジ用
         Dim count_sjis As Integer = 0     'ジャッジ用
         Dim count_euc As Integer = 0      'ジャッジ用
         Dim count_utf8 As Integer = 0     'ジャッジ用
@@ -350,12 +348,12 @@ L1:
         End If
     End Function
     Public Function CheckTaskBarTopMost(ByVal TBHwnd As Integer) As Boolean
-        Dim Dummy As Long
-        Dim Dummy2 As Long
-        Dummy = GetWindowLong(TBHwnd, GWL_EXSTYLE)
+        Dim WindowExStyle As Long
+        Dim TopMostBit As Long
+        WindowExStyle = GetWindowLong(TBHwnd, GWL_EXSTYLE)
         ' Tests the WS_EX_TOPMOST bit of the window's extended style.
-        Dummy2 = Dummy And WS_EX_TOPMOST
-        If Dummy2 = 0 Then
+        TopMostBit = WindowExStyle And WS_EX_TOPMOST
+        If TopMostBit = 0 Then
             Return False
         Else
             Return True
@@ -428,31 +426,28 @@ L1:
     ''' 1-7 registers the key with no modifier. ConvKeyCodeToText reads the same code.
     ''' </summary>
     Public Function SetHotKey(ByVal HWnd As IntPtr, ByVal HotKeyID As Integer, ByVal MaskKeyCode As Integer, ByVal KeyCode As Integer) As Boolean
-        Dim Key1 As Integer
-        Dim Key2 As Integer = 0
-
-        Key1 = CInt(KeyCode)
+        Dim Modifiers As Integer = 0
 
         Select Case MaskKeyCode
             Case 1
-                Key2 = MOD_SHIFT
+                Modifiers = MOD_SHIFT
             Case 2
-                Key2 = MOD_CONTROL
+                Modifiers = MOD_CONTROL
             Case 3
-                Key2 = MOD_CONTROL + MOD_SHIFT
+                Modifiers = MOD_CONTROL + MOD_SHIFT
             Case 4
-                Key2 = MOD_ALT
+                Modifiers = MOD_ALT
             Case 5
-                Key2 = MOD_ALT + MOD_CONTROL
+                Modifiers = MOD_ALT + MOD_CONTROL
             Case 6
-                Key2 = MOD_ALT + MOD_SHIFT
+                Modifiers = MOD_ALT + MOD_SHIFT
             Case 7
-                Key2 = MOD_ALT + MOD_CONTROL + MOD_SHIFT
+                Modifiers = MOD_ALT + MOD_CONTROL + MOD_SHIFT
         End Select
 
         ' RegisterHotKey returns nonzero on success. It fails when the same key combination is
         ' already registered.
-        If RegisterHotKey(HWnd, HotKeyID, Key2, Key1) Then
+        If RegisterHotKey(HWnd, HotKeyID, Modifiers, KeyCode) Then
             Return True
         Else
             Return False
@@ -474,12 +469,12 @@ L1:
         Return (AtomID)
     End Function
     Public Function DeleteAtomID(ByVal AtomID As Integer) As Boolean
-        Dim Err As Integer
+        Dim Ret As Integer
 
-        Err = GlobalDeleteAtom(AtomID)
+        Ret = GlobalDeleteAtom(AtomID)
         ' GlobalDeleteAtom returns 0 on success, so the test is reversed compared with the other
         ' Win32 wrappers here.
-        If Err = 0 Then
+        If Ret = 0 Then
             Return True
         Else
             Return False
@@ -492,10 +487,8 @@ L1:
     ''' </summary>
     Public Function GetMWeekIndex(ByVal ADate As Date) As Integer
         Dim P_Day As Integer
-        Dim P_WeekDay As Integer
 
         P_Day = ADate.Day
-        P_WeekDay = Weekday(ADate, FirstDayOfWeek.Sunday)
 
         If P_Day / 7 <= 1 Then
             Return 1
@@ -612,8 +605,8 @@ L1:
         If WSH Is Nothing Then
             Return (False)
         End If
-        Dim StartupFolder As String = WSH.SpecialFolders.Item("Desktop")
-        With WSH.CreateShortcut(StartupFolder & "\" & ShortcutTitle & ".lnk")  'ショートカット名を指定
+        Dim DesktopFolder As String = WSH.SpecialFolders.Item("Desktop")
+        With WSH.CreateShortcut(DesktopFolder & "\" & ShortcutTitle & ".lnk")  'ショートカット名を指定
             .TargetPath = AppPath   'リンク先（実行ファイル）を指定
             .Arguments = AppCommand   '実行時の引数を指定
             .Hotkey = ShortcutKey    'ホットキーを指定（任意）
@@ -624,7 +617,7 @@ L1:
         End With
         WSH = Nothing
 
-        ResultPath = StartupFolder & "\" & ShortcutTitle & ".lnk"
+        ResultPath = DesktopFolder & "\" & ShortcutTitle & ".lnk"
 
         Return (True)
 
@@ -815,14 +808,11 @@ L1:
         On Error GoTo Err
         Dim PPoint As Point
         Dim CPoint As Point
-        Dim TopControl As Control
-        Dim Form As Form
 
         ' マウスがコントロールに乗っているかチェックする
         Dim P As Point = System.Windows.Forms.Control.MousePosition ' マウスのスクリーン座標
 
         CPoint = AControl.PointToClient(P) ' マウス座標をコントロール座標へ
-        Dim AA = AControl.Size
         If AControl.ClientRectangle.Contains(CPoint) Then ' マウスがコントロールに乗っているか??
             ' マウスがコントロールに良る場合、マウスの位置にポップアップを表示する
             Help.ShowPopup(AControl, HelpString, P)
@@ -842,19 +832,19 @@ Err:
     Public Function ConvKeyCodeToText(ByVal KeyCode As Integer, ByVal ShiftCode As Integer) As String
         Dim Ret As String
         Select Case ShiftCode
-            Case 1 * 1
+            Case 1
                 Ret = "Shift+"
-            Case 2 * 1
+            Case 2
                 Ret = "Ctrl+"
-            Case 3 * 1
+            Case 3
                 Ret = "Ctrl+Shift+"
-            Case 4 * 1
+            Case 4
                 Ret = "Alt+"
-            Case 5 * 1
+            Case 5
                 Ret = "Ctrl+Alt+"
-            Case 6 * 1
+            Case 6
                 Ret = "Alt+Shift+"
-            Case 7 * 1
+            Case 7
                 Ret = "Ctrl+Alt+Shift+"
             Case Else
                 Ret = ""
@@ -944,16 +934,15 @@ Err:
         Return Ret
     End Function
     Public Function MakeHTMLHelpCmdLine(ByVal HTMLHelpFileName As String, Optional ByRef HelpID As String = "") As String
-        Dim CmdLine As String = HTMLHelpFileName
         Dim Ret As String
 
         If HelpID <> "" Then
             ' Builds an hh.exe command that opens the topic html/<HelpID>.html inside the compiled
             ' help file.
-            Ret = "hh.exe mk:@MSITStore:" & CmdLine & "::/html/" & HelpID & ".html"
+            Ret = "hh.exe mk:@MSITStore:" & HTMLHelpFileName & "::/html/" & HelpID & ".html"
 
         Else
-            Ret = "hh.exe mk:@MSITStore:" & CmdLine
+            Ret = "hh.exe mk:@MSITStore:" & HTMLHelpFileName
         End If
 
         Return Ret
@@ -991,18 +980,18 @@ Err:
     End Function
     Public Function GetWindowHwnd(ByRef StartHwnd As Integer, ByRef WindowText As String) As Integer
         On Error Resume Next
-        Dim Dummy As String
+        Dim TitleBuf As String
         Dim Hwnd As Integer
 
         ' Only direct children of StartHwnd are searched, in z-order.
         Hwnd = GetWindow(StartHwnd, GW_CHILD)
         Do While Hwnd <> 0
-            Dummy = Space(256)
-            Call GetWindowText(Hwnd, Dummy, 255)
+            TitleBuf = Space(256)
+            Call GetWindowText(Hwnd, TitleBuf, 255)
 
             ' The buffer is space-filled, so this is a prefix match on the title. An empty
             ' WindowText matches the first child found.
-            If WindowText = Left$(Dummy, Len(WindowText)) Then
+            If WindowText = Left$(TitleBuf, Len(WindowText)) Then
                 Return (Hwnd)
             End If
 
@@ -1314,8 +1303,7 @@ eL1:
 
     Public Property ErrorFileName() As String
         Get
-            Dim Ret As String = mstrErrorFileName
-            Return Ret
+            Return mstrErrorFileName
         End Get
         Set(ByVal NewValue As String)
             mstrErrorFileName = NewValue
@@ -1386,10 +1374,7 @@ eL1:
     Public Function GetMyFileInfo(ByVal InfoIndex As GMFI) As String
         On Error Resume Next
         Dim FVI As FileVersionInfo
-        FVI = FVI.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
-
-        Dim Pos As Integer
-        Dim WStr As String
+        FVI = FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
         Select Case InfoIndex
             Case GMFI.gmfiVerMajor
@@ -1407,12 +1392,12 @@ eL1:
             Case GMFI.gmfiPath
                 Dim PathName As String
                 Dim ShortPathName As String
-                Dim pos2 As Integer
+                Dim Pos As Integer
 
                 PathName = FVI.FileName
-                pos2 = InStrRev(PathName, "\")
+                Pos = InStrRev(PathName, "\")
                 ' Strips the file name, leaving the folder without a trailing backslash.
-                ShortPathName = Left(PathName, pos2 - 1)
+                ShortPathName = Left(PathName, Pos - 1)
                 Return (ShortPathName)
             Case GMFI.gmfiFullVersion
                 ' Minor and build are joined with no separator. For example, version 1.2.3 gives
