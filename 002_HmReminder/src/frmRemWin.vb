@@ -43,7 +43,6 @@ Public Class frmRemWin
     ' **************************************************************
     Private Sub RefreshRunTime()
         Dim dateNext As Date = Nothing
-        Dim dateSafeNext As Date = Nothing
         Dim dateWork As Date = Nothing
 
         ' Only enabled controls count. A checkbox that is disabled for the current run type
@@ -550,7 +549,6 @@ Public Class frmRemWin
 
     Private Sub SetDefDTP()
         Dim dateBuffer As Date = Nothing
-        Dim dateWorkBuffer As Date = Nothing
         Dim strBuffer As String = ""
 
         ' SetDefValue already limits DayType to 1000, and this cap also covers values set
@@ -789,7 +787,7 @@ Public Class frmRemWin
         End If
 
         ' The calendar follows the date just placed in DTP.
-        MC.SetDate(CDate(dateBuffer))
+        MC.SetDate(dateBuffer)
         ' Setting SelectedIndex from code does not raise SelectionChangeCommitted, so the handler
         ' is called by hand to enable or disable the detail controls for the loaded run type.
         Call ProTypeOpt_SelectionChangeCommitted(Nothing, New System.EventArgs)
@@ -797,7 +795,6 @@ Public Class frmRemWin
     End Sub
 
     Public Sub SetDefPreDayOpt()
-        Dim dateBase As Date = Nothing, dateBuffer As Date = Nothing
 
 
         If pbolHMMMakeReminderFlg Then
@@ -1025,7 +1022,6 @@ Public Class frmRemWin
     Public Sub frmRemWin_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim strMessage As String = ""
         Dim intEnd As Integer = 0
-        Dim intMinus As Integer = 0
         Dim intCount As Integer = 0
         Dim intIndex As Integer = -1
         Dim intAddressCount As Integer = -1
@@ -1858,7 +1854,6 @@ LocalERR:
         Dim strDateBuffer As String = ""
         Dim bolUnicode As Boolean = False
 
-        Dim strErrMsg As String
 
         ' ******************************************************************************
         ' ********    2.0で追加　記入項目に問題があれば設定をキャンセルする
@@ -2363,11 +2358,6 @@ LocalERR:
         ' **** セレクトリストボックスの選択タイプによって
         ' **** オプションを切り替える
         ' *****************************************************************************
-        Dim bolOptionActivate As Boolean = False
-        Dim dateWorkC As Date = Nothing
-        Dim dateBuffer As Date = Nothing
-
-        dateBuffer = Now
 
 
         ' Everything is enabled first, and each case then disables what its type does not use.
@@ -2411,7 +2401,6 @@ LocalERR:
                 DateMOptType.Enabled = False
 
 
-                dateWorkC = DTP.Value
             Case 2
                 ' **** 月毎実行
                 Label1.Enabled = False
@@ -2423,7 +2412,6 @@ LocalERR:
                 DateMOptTypeLabel.Enabled = True
                 DateMOptType.Enabled = True
 
-                dateWorkC = DTP.Value
             Case 3
                 ' **** 年毎実行（フォールバック対応）
                 Label1.Enabled = False
@@ -2435,7 +2423,6 @@ LocalERR:
 
                 DateMOptTypeLabel.Enabled = False
                 DateMOptType.Enabled = False
-                dateWorkC = DTP.Value
 
             Case 4
                 ' **** 毎日実行
@@ -2448,7 +2435,6 @@ LocalERR:
 
                 DateMOptTypeLabel.Enabled = False
                 DateMOptType.Enabled = False
-                dateWorkC = DTP.Value
 
                 ' *********************************************************
                 ' **** 2.11 毎日実行では、プレ実行を不能とする
