@@ -30,7 +30,7 @@ Public Class frmRemWin
     ''' This holds the MsgBoxResult of the replace-or-append prompt: 6 replaces, 7 appends, and 2
     ''' cancels. OFD_FileOk reads it.
     ''' </summary>
-    Private pintAttachFileReplace As Integer = 6 ' デフォルト値は「はい」の定数
+    Private mintAttachFileReplace As Integer = MsgBoxResult.Yes ' デフォルト値は「はい」の定数
 
 
     ' **************************************************************
@@ -2526,13 +2526,13 @@ LocalERR:
         Dim pstrFilename As String = AttachFile.Text
 
         ' The default 6 (Yes, replace) applies when the field is empty. 2 is Cancel.
-        pintAttachFileReplace = 6
+        mintAttachFileReplace = MsgBoxResult.Yes
 
         ' 既に添付ファイルが指定されている場合
         If pstrFilename <> "" Then
-            pintAttachFileReplace = MsgBox("既に指定されてる添付ファイルを置き換えますか？" & vbCrLf & "[はい] = 置き換え" & vbCrLf & "[いいえ] = 追加", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, My.Application.Info.Title)
+            mintAttachFileReplace = MsgBox("既に指定されてる添付ファイルを置き換えますか？" & vbCrLf & "[はい] = 置き換え" & vbCrLf & "[いいえ] = 追加", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, My.Application.Info.Title)
 
-            If pintAttachFileReplace = 2 Then
+            If mintAttachFileReplace = MsgBoxResult.Cancel Then
                 'キャンセル
                 Exit Sub
             End If
@@ -2585,7 +2585,7 @@ LocalERR:
             Case "添付ファイルの選択"
 
                 ' *** ファイルを追加操作している場合は、元のデータを保持
-                If pintAttachFileReplace = 7 And AttachFile.Text <> "" Then
+                If mintAttachFileReplace = MsgBoxResult.No And AttachFile.Text <> "" Then
                     strAttach = AttachFile.Text & ";"
                 End If
 
