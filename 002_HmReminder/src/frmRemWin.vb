@@ -2107,27 +2107,27 @@ LocalERR:
         '****          2010/10/01
         ' ******************************************************************************
 
-        Dim pstrFilename As String = ""
+        Dim strFilename As String = ""
         ' ** 5210　が切り替えバージョン
-        Dim pverHMM52 As Integer = 0
-        Dim pdateHMM52 As Date = "2009/08/10 13:00:00"
-        Dim UPdate As Date = Nothing
-        pstrFilename = psttTKInfo.AppDir & "\" & pclsTK.ExecFilename
-        If pclsFS.CheckFile(pstrFilename) Then
-            pverHMM52 = pclsTK.VersionInt()
-            UPdate = pclsFS.GetFileInfo(pstrFilename,
+        Dim lngVer As Integer = 0
+        Dim dateHMM52 As Date = "2009/08/10 13:00:00"
+        Dim dateUpdate As Date = Nothing
+        strFilename = psttTKInfo.AppDir & "\" & pclsTK.ExecFilename
+        If pclsFS.CheckFile(strFilename) Then
+            lngVer = pclsTK.VersionInt()
+            dateUpdate = pclsFS.GetFileInfo(strFilename,
                                          clsFileSystem.GFIII.LastWriteTime)
         Else
             ' Without the client executable, the version stays 0 and the internal address book is
             ' used.
-            pverHMM52 = 0
-            UPdate = Nothing
+            lngVer = 0
+            dateUpdate = Nothing
         End If
         ' 秀丸メールのバージョンを表す数字がVer.6.50以上なら
-        If 5210 <= pverHMM52 Then
+        If 5210 <= lngVer Then
             ' 秀丸のEXEファイルバージョンが、（秀丸メールVer.5.21登録5日）以降であれば
 
-            If DateDiff(DateInterval.Minute, pdateHMM52, UPdate) > 0 Then
+            If DateDiff(DateInterval.Minute, dateHMM52, dateUpdate) > 0 Then
 
                 ' === Ver.6.61 秀丸メールがVer.5.21 登録5日以降（このファイルを作った日付）であれば
 
@@ -2139,7 +2139,7 @@ LocalERR:
                 ' The client is launched with "adrbooksel" and the handle of the hidden
                 ' AddressBuffer label. AddressBuffer.Text is read afterwards, and it was cleared
                 ' before the launch so a leftover value is not taken as a new pick.
-                pclsMF.ShellEx(pstrFilename, "adrbooksel " & AddressBuffer.Handle.ToString, MyFunction.SHEX.shexWSNormal, True, 0)
+                pclsMF.ShellEx(strFilename, "adrbooksel " & AddressBuffer.Handle.ToString, MyFunction.SHEX.shexWSNormal, True, 0)
 
                 pbolShowTKAddbookFlg = False
 
@@ -2478,17 +2478,17 @@ LocalERR:
     ' **** 本文ファイルキーをクリック時の動作
     ' *************************************************************
     Private Sub CKey_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CKey.Click
-        Dim pstrFilename As String = "", pstrFolder As String = "", pstrCut As String = ""
+        Dim strFilename As String = "", strFolder As String = "", strName As String = ""
 
-        pstrFilename = BodyFile.Text
-        If pstrFilename <> "" Then
+        strFilename = BodyFile.Text
+        If strFilename <> "" Then
             ' *** 指定がある場合
-            pstrFolder = pclsFS.GetFileInfo(pstrFilename, clsFileSystem.GFIII.FolderName)
-            pstrCut = pclsFS.GetFileInfo(pstrFilename, clsFileSystem.GFIII.Name)
+            strFolder = pclsFS.GetFileInfo(strFilename, clsFileSystem.GFIII.FolderName)
+            strName = pclsFS.GetFileInfo(strFilename, clsFileSystem.GFIII.Name)
             With OFD
                 .Title = "本文ファイルの選択"
-                .InitialDirectory = pstrFolder
-                .FileName = pstrCut
+                .InitialDirectory = strFolder
+                .FileName = strName
                 .DefaultExt = "txt"
                 .Filter = "Text files (*.txt)|*.txt"
                 ' *** .CheckFileExists = TRUEの場合は、存在しないファイルは選択できない。
@@ -2523,13 +2523,12 @@ LocalERR:
     ' **** 添付ファイルキーをクリック時の動作
     ' *************************************************************
     Private Sub Ckey2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Ckey2.Click
-        Dim pstrFilename As String = AttachFile.Text
 
         ' The default 6 (Yes, replace) applies when the field is empty. 2 is Cancel.
         mintAttachFileReplace = MsgBoxResult.Yes
 
         ' 既に添付ファイルが指定されている場合
-        If pstrFilename <> "" Then
+        If AttachFile.Text <> "" Then
             mintAttachFileReplace = MsgBox("既に指定されてる添付ファイルを置き換えますか？" & vbCrLf & "[はい] = 置き換え" & vbCrLf & "[いいえ] = 追加", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, My.Application.Info.Title)
 
             If mintAttachFileReplace = MsgBoxResult.Cancel Then
