@@ -2181,10 +2181,10 @@ LocalERR:
     ' *************************************************************
     Private Sub EKey_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EKey.Click
 
-        Dim pstrBodyFileName As String = ""
+        Dim strBodyFileName As String = ""
         Dim strHeader As String = ""
         Dim bolUnicode As Boolean = False
-        Dim encShift As System.Text.Encoding = Nothing
+        Dim encBodyFile As System.Text.Encoding = Nothing
 
         Dim strData1 As String = "", strData2 As String = ""
         Dim tmpFilename As String = ""
@@ -2201,26 +2201,26 @@ LocalERR:
         ' *** 本文ファイルが指定されていない場合は、標準ファイル名をセットする
         If BodyFile.Text = "" Then
             ' Without a named body file, the file defaults to <data folder>\<reminder id>.TXT.
-            pstrBodyFileName = pstrDataFolder & "\" & pstrRemID & ".TXT"
+            strBodyFileName = pstrDataFolder & "\" & pstrRemID & ".TXT"
         Else
-            pstrBodyFileName = BodyFile.Text
+            strBodyFileName = BodyFile.Text
         End If
 
         ' *** 一時作成ファイル
         tmpFilename = pstrTmpFolder & "\" & pstrRemID & ".tmp"
 
         ' *** 本文ファイルがまだ、作成されていない場合は仮作成する
-        If pclsFS.CheckFile(pstrBodyFileName) = False Then
+        If pclsFS.CheckFile(strBodyFileName) = False Then
             ' The placeholder's encoding follows the header: UTF-8 when the header needs Unicode,
             ' otherwise Shift-JIS.
             If bolUnicode = True Then
-                pclsFS.TextFileWrite(pstrBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.UTF8)
+                pclsFS.TextFileWrite(strBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.UTF8)
             Else
-                pclsFS.TextFileWrite(pstrBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+                pclsFS.TextFileWrite(strBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
             End If
 
             ' *** 本文ファイルの作成余地があるかを調べる
-            If pclsFS.CheckFile(pstrBodyFileName) = False Then
+            If pclsFS.CheckFile(strBodyFileName) = False Then
                 MsgBox("　指定のファイルは、" & My.Application.Info.Title & "では、" & _
                        "編集できないファイルです。", _
                        MsgBoxStyle.Information, _
@@ -2229,7 +2229,7 @@ LocalERR:
             Else
                 ' *** 仮作成したファイルの内容と日付を保持する
                 mbolMakeBodyFileFlg = True
-                mstrBodyFileName = pstrBodyFileName
+                mstrBodyFileName = strBodyFileName
                 If bolUnicode = True Then
                     mstrBodyFileBuffer = pclsFS.TextFileReadAll(mstrBodyFileName, clsFileSystem.FILEENCODETYPE.UTF8)
                 Else
@@ -2240,7 +2240,7 @@ LocalERR:
             End If
         Else
             Dim strFolder As String = ""
-            strFolder = pclsFS.GetFileInfo(pstrBodyFileName, clsFileSystem.GFIII.FolderName)
+            strFolder = pclsFS.GetFileInfo(strBodyFileName, clsFileSystem.GFIII.FolderName)
             pclsFS.DeleteFile(strFolder & "\hmreminder.tmp", clsFileSystem.FILEDELETEMODE.NoMessage)
 
             pclsFS.TextFileWrite(strFolder & "\hmreminder.tmp", vbCrLf, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
@@ -2255,12 +2255,12 @@ LocalERR:
         End If
 
         ' *** 本文ファイルの文字コードを変換する
-        encShift = pclsFS.CheckFileCode(pstrBodyFileName)
+        encBodyFile = pclsFS.CheckFileCode(strBodyFileName)
 
-        If encShift IsNot Nothing Then
-            strData1 = My.Computer.FileSystem.ReadAllText(pstrBodyFileName, encShift)
+        If encBodyFile IsNot Nothing Then
+            strData1 = My.Computer.FileSystem.ReadAllText(strBodyFileName, encBodyFile)
             If bolUnicode = True Then
-                pclsFS.TextFileWrite(pstrBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.UTF8)
+                pclsFS.TextFileWrite(strBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.UTF8)
             Else
                 ' The text is re-encoded as Shift-JIS through a temp file, and the body file is
                 ' overwritten only if reading it back gives identical text. Text with characters
@@ -2269,12 +2269,12 @@ LocalERR:
                 pclsFS.TextFileWrite(tmpFilename, strData1, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
                 strData2 = pclsFS.TextFileReadAll(tmpFilename, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
                 If strData1 = strData2 Then
-                    pclsFS.TextFileWrite(pstrBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+                    pclsFS.TextFileWrite(strBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
                 End If
             End If
         End If
 
-        BodyFile.Text = pstrBodyFileName
+        BodyFile.Text = strBodyFileName
 
         ' EditMode 0 edits in the built-in modal editor. EditMode 1 opens the file in the
         ' associated editor and returns at once, so the placeholder cleanup below is not reached
@@ -2294,7 +2294,7 @@ LocalERR:
             Case 1
                 ' *** 関連付けられたエディタで本文ファイルを開く
 
-                pclsMF.ShellEx(pstrBodyFileName, "", MyFunction.SHEX.shexWSNormal, False, 0)
+                pclsMF.ShellEx(strBodyFileName, "", MyFunction.SHEX.shexWSNormal, False, 0)
 
                 Exit Sub
 
