@@ -240,15 +240,15 @@ Public Class frmRemWin
     Private Sub frmRemWin_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' This acts only while pbolShowTKAddbookFlg is set, around the address book launch in
         ' AKey_Click. It makes at most 101 attempts, pumping messages between tries.
-        Dim TempH As Integer = 0
+        Dim intAddbookHandle As Integer = 0
         If pbolShowTKAddbookFlg Then
-            TempH = pclsTK.GetAddbookHandle()
-            If TempH Then
+            intAddbookHandle = pclsTK.GetAddbookHandle()
+            If intAddbookHandle Then
                 Dim LoopC As Integer = 0
                 Do
                     If Not (LoopC <= 100) Then Exit Do
-                    If TempH = GetForegroundWindow() Then Exit Do
-                    Call SetForegroundWindow(TempH)
+                    If intAddbookHandle = GetForegroundWindow() Then Exit Do
+                    Call SetForegroundWindow(intAddbookHandle)
                     Application.DoEvents()
                     LoopC += 1
                 Loop
