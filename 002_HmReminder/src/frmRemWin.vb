@@ -1024,7 +1024,7 @@ Public Class frmRemWin
         Dim intEnd As Integer = 0
         Dim intCount As Integer = 0
         Dim intIndex As Integer = -1
-        Dim intAddressCount As Integer = -1
+        Dim intRemAccountIndex As Integer = -1
         Dim strList(100) As String
         Dim strHelp As String
 
@@ -1355,7 +1355,7 @@ Public Class frmRemWin
         ' ****    管理テーブルにある値を画面上に設定する
         intEnd = 0
         intCount = -1
-        intAddressCount = -1
+        intRemAccountIndex = -1
 
         ' *************************************
         ' ****      アカウントの設定
@@ -1380,10 +1380,10 @@ Public Class frmRemWin
                 End If
             End If
 
-            If intAddressCount = -1 Then
+            If intRemAccountIndex = -1 Then
                 If psttTempRemInfo.Account <> "" Then
                     If psttTKInfo.AccountList(intCount) = psttTempRemInfo.Account Then
-                        intAddressCount = intCount
+                        intRemAccountIndex = intCount
                     End If
                 End If
             End If
@@ -1391,14 +1391,14 @@ Public Class frmRemWin
             intCount = intCount + 1
         Loop
 
-        If intAddressCount = -1 Then
+        If intRemAccountIndex = -1 Then
             If intIndex = -1 Then intIndex = 0
             If AcountList.Items.Count <> 0 Then
                 AcountList.SelectedIndex = intIndex
             End If
         Else
-            If AcountList.Items.Count >= intAddressCount Then
-                AcountList.SelectedIndex = intAddressCount
+            If AcountList.Items.Count >= intRemAccountIndex Then
+                AcountList.SelectedIndex = intRemAccountIndex
             End If
         End If
 
@@ -1408,7 +1408,6 @@ Public Class frmRemWin
         ' *************************************
 
         ReDim strList(100)
-        intAddressCount = -1
         intEnd = GetToAddressList(strList)
         intCount = 0
         AddressList.Items.Clear()
