@@ -30,7 +30,7 @@ Public Class frmRemWin
     ''' This holds the MsgBoxResult of the replace-or-append prompt: 6 replaces, 7 appends, and 2
     ''' cancels. OFD_FileOk reads it.
     ''' </summary>
-    Private pintAttachFileReplace As Integer = 6 ' デフォルト値は「はい」の定数
+    Private mintAttachFileReplace As Integer = MsgBoxResult.Yes ' デフォルト値は「はい」の定数
 
 
     ' **************************************************************
@@ -43,7 +43,6 @@ Public Class frmRemWin
     ' **************************************************************
     Private Sub RefreshRunTime()
         Dim dateNext As Date = Nothing
-        Dim dateSafeNext As Date = Nothing
         Dim dateWork As Date = Nothing
 
         ' Only enabled controls count. A checkbox that is disabled for the current run type
@@ -241,15 +240,15 @@ Public Class frmRemWin
     Private Sub frmRemWin_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' This acts only while pbolShowTKAddbookFlg is set, around the address book launch in
         ' AKey_Click. It makes at most 101 attempts, pumping messages between tries.
-        Dim TempH As Integer = 0
+        Dim intAddbookHandle As Integer = 0
         If pbolShowTKAddbookFlg Then
-            TempH = pclsTK.GetAddbookHandle()
-            If TempH Then
+            intAddbookHandle = pclsTK.GetAddbookHandle()
+            If intAddbookHandle Then
                 Dim LoopC As Integer = 0
                 Do
                     If Not (LoopC <= 100) Then Exit Do
-                    If TempH = GetForegroundWindow() Then Exit Do
-                    Call SetForegroundWindow(TempH)
+                    If intAddbookHandle = GetForegroundWindow() Then Exit Do
+                    Call SetForegroundWindow(intAddbookHandle)
                     Application.DoEvents()
                     LoopC += 1
                 Loop
@@ -550,7 +549,6 @@ Public Class frmRemWin
 
     Private Sub SetDefDTP()
         Dim dateBuffer As Date = Nothing
-        Dim dateWorkBuffer As Date = Nothing
         Dim strBuffer As String = ""
 
         ' SetDefValue already limits DayType to 1000, and this cap also covers values set
@@ -789,7 +787,7 @@ Public Class frmRemWin
         End If
 
         ' The calendar follows the date just placed in DTP.
-        MC.SetDate(CDate(dateBuffer))
+        MC.SetDate(dateBuffer)
         ' Setting SelectedIndex from code does not raise SelectionChangeCommitted, so the handler
         ' is called by hand to enable or disable the detail controls for the loaded run type.
         Call ProTypeOpt_SelectionChangeCommitted(Nothing, New System.EventArgs)
@@ -797,7 +795,6 @@ Public Class frmRemWin
     End Sub
 
     Public Sub SetDefPreDayOpt()
-        Dim dateBase As Date = Nothing, dateBuffer As Date = Nothing
 
 
         If pbolHMMMakeReminderFlg Then
@@ -1025,10 +1022,9 @@ Public Class frmRemWin
     Public Sub frmRemWin_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim strMessage As String = ""
         Dim intEnd As Integer = 0
-        Dim intMinus As Integer = 0
         Dim intCount As Integer = 0
         Dim intIndex As Integer = -1
-        Dim intAddressCount As Integer = -1
+        Dim intRemAccountIndex As Integer = -1
         Dim strList(100) As String
         Dim strHelp As String
 
@@ -1359,7 +1355,7 @@ Public Class frmRemWin
         ' ****    管理テーブルにある値を画面上に設定する
         intEnd = 0
         intCount = -1
-        intAddressCount = -1
+        intRemAccountIndex = -1
 
         ' *************************************
         ' ****      アカウントの設定
@@ -1384,10 +1380,10 @@ Public Class frmRemWin
                 End If
             End If
 
-            If intAddressCount = -1 Then
+            If intRemAccountIndex = -1 Then
                 If psttTempRemInfo.Account <> "" Then
                     If psttTKInfo.AccountList(intCount) = psttTempRemInfo.Account Then
-                        intAddressCount = intCount
+                        intRemAccountIndex = intCount
                     End If
                 End If
             End If
@@ -1395,14 +1391,14 @@ Public Class frmRemWin
             intCount = intCount + 1
         Loop
 
-        If intAddressCount = -1 Then
+        If intRemAccountIndex = -1 Then
             If intIndex = -1 Then intIndex = 0
             If AcountList.Items.Count <> 0 Then
                 AcountList.SelectedIndex = intIndex
             End If
         Else
-            If AcountList.Items.Count >= intAddressCount Then
-                AcountList.SelectedIndex = intAddressCount
+            If AcountList.Items.Count >= intRemAccountIndex Then
+                AcountList.SelectedIndex = intRemAccountIndex
             End If
         End If
 
@@ -1412,7 +1408,6 @@ Public Class frmRemWin
         ' *************************************
 
         ReDim strList(100)
-        intAddressCount = -1
         intEnd = GetToAddressList(strList)
         intCount = 0
         AddressList.Items.Clear()
@@ -1858,7 +1853,6 @@ LocalERR:
         Dim strDateBuffer As String = ""
         Dim bolUnicode As Boolean = False
 
-        Dim strErrMsg As String
 
         ' ******************************************************************************
         ' ********    2.0で追加　記入項目に問題があれば設定をキャンセルする
@@ -2112,27 +2106,27 @@ LocalERR:
         '****          2010/10/01
         ' ******************************************************************************
 
-        Dim pstrFilename As String = ""
+        Dim strFilename As String = ""
         ' ** 5210　が切り替えバージョン
-        Dim pverHMM52 As Integer = 0
-        Dim pdateHMM52 As Date = "2009/08/10 13:00:00"
-        Dim UPdate As Date = Nothing
-        pstrFilename = psttTKInfo.AppDir & "\" & pclsTK.ExecFilename
-        If pclsFS.CheckFile(pstrFilename) Then
-            pverHMM52 = pclsTK.VersionInt()
-            UPdate = pclsFS.GetFileInfo(pstrFilename,
+        Dim lngVer As Integer = 0
+        Dim dateHMM52 As Date = "2009/08/10 13:00:00"
+        Dim dateUpdate As Date = Nothing
+        strFilename = psttTKInfo.AppDir & "\" & pclsTK.ExecFilename
+        If pclsFS.CheckFile(strFilename) Then
+            lngVer = pclsTK.VersionInt()
+            dateUpdate = pclsFS.GetFileInfo(strFilename,
                                          clsFileSystem.GFIII.LastWriteTime)
         Else
             ' Without the client executable, the version stays 0 and the internal address book is
             ' used.
-            pverHMM52 = 0
-            UPdate = Nothing
+            lngVer = 0
+            dateUpdate = Nothing
         End If
         ' 秀丸メールのバージョンを表す数字がVer.6.50以上なら
-        If 5210 <= pverHMM52 Then
+        If 5210 <= lngVer Then
             ' 秀丸のEXEファイルバージョンが、（秀丸メールVer.5.21登録5日）以降であれば
 
-            If DateDiff(DateInterval.Minute, pdateHMM52, UPdate) > 0 Then
+            If DateDiff(DateInterval.Minute, dateHMM52, dateUpdate) > 0 Then
 
                 ' === Ver.6.61 秀丸メールがVer.5.21 登録5日以降（このファイルを作った日付）であれば
 
@@ -2144,7 +2138,7 @@ LocalERR:
                 ' The client is launched with "adrbooksel" and the handle of the hidden
                 ' AddressBuffer label. AddressBuffer.Text is read afterwards, and it was cleared
                 ' before the launch so a leftover value is not taken as a new pick.
-                pclsMF.ShellEx(pstrFilename, "adrbooksel " & AddressBuffer.Handle.ToString, MyFunction.SHEX.shexWSNormal, True, 0)
+                pclsMF.ShellEx(strFilename, "adrbooksel " & AddressBuffer.Handle.ToString, MyFunction.SHEX.shexWSNormal, True, 0)
 
                 pbolShowTKAddbookFlg = False
 
@@ -2186,10 +2180,10 @@ LocalERR:
     ' *************************************************************
     Private Sub EKey_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EKey.Click
 
-        Dim pstrBodyFileName As String = ""
+        Dim strBodyFileName As String = ""
         Dim strHeader As String = ""
         Dim bolUnicode As Boolean = False
-        Dim encShift As System.Text.Encoding = Nothing
+        Dim encBodyFile As System.Text.Encoding = Nothing
 
         Dim strData1 As String = "", strData2 As String = ""
         Dim tmpFilename As String = ""
@@ -2206,26 +2200,26 @@ LocalERR:
         ' *** 本文ファイルが指定されていない場合は、標準ファイル名をセットする
         If BodyFile.Text = "" Then
             ' Without a named body file, the file defaults to <data folder>\<reminder id>.TXT.
-            pstrBodyFileName = pstrDataFolder & "\" & pstrRemID & ".TXT"
+            strBodyFileName = pstrDataFolder & "\" & pstrRemID & ".TXT"
         Else
-            pstrBodyFileName = BodyFile.Text
+            strBodyFileName = BodyFile.Text
         End If
 
         ' *** 一時作成ファイル
         tmpFilename = pstrTmpFolder & "\" & pstrRemID & ".tmp"
 
         ' *** 本文ファイルがまだ、作成されていない場合は仮作成する
-        If pclsFS.CheckFile(pstrBodyFileName) = False Then
+        If pclsFS.CheckFile(strBodyFileName) = False Then
             ' The placeholder's encoding follows the header: UTF-8 when the header needs Unicode,
             ' otherwise Shift-JIS.
             If bolUnicode = True Then
-                pclsFS.TextFileWrite(pstrBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.UTF8)
+                pclsFS.TextFileWrite(strBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.UTF8)
             Else
-                pclsFS.TextFileWrite(pstrBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+                pclsFS.TextFileWrite(strBodyFileName, vbCrLf, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
             End If
 
             ' *** 本文ファイルの作成余地があるかを調べる
-            If pclsFS.CheckFile(pstrBodyFileName) = False Then
+            If pclsFS.CheckFile(strBodyFileName) = False Then
                 MsgBox("　指定のファイルは、" & My.Application.Info.Title & "では、" & _
                        "編集できないファイルです。", _
                        MsgBoxStyle.Information, _
@@ -2234,7 +2228,7 @@ LocalERR:
             Else
                 ' *** 仮作成したファイルの内容と日付を保持する
                 mbolMakeBodyFileFlg = True
-                mstrBodyFileName = pstrBodyFileName
+                mstrBodyFileName = strBodyFileName
                 If bolUnicode = True Then
                     mstrBodyFileBuffer = pclsFS.TextFileReadAll(mstrBodyFileName, clsFileSystem.FILEENCODETYPE.UTF8)
                 Else
@@ -2245,7 +2239,7 @@ LocalERR:
             End If
         Else
             Dim strFolder As String = ""
-            strFolder = pclsFS.GetFileInfo(pstrBodyFileName, clsFileSystem.GFIII.FolderName)
+            strFolder = pclsFS.GetFileInfo(strBodyFileName, clsFileSystem.GFIII.FolderName)
             pclsFS.DeleteFile(strFolder & "\hmreminder.tmp", clsFileSystem.FILEDELETEMODE.NoMessage)
 
             pclsFS.TextFileWrite(strFolder & "\hmreminder.tmp", vbCrLf, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
@@ -2260,12 +2254,12 @@ LocalERR:
         End If
 
         ' *** 本文ファイルの文字コードを変換する
-        encShift = pclsFS.CheckFileCode(pstrBodyFileName)
+        encBodyFile = pclsFS.CheckFileCode(strBodyFileName)
 
-        If encShift IsNot Nothing Then
-            strData1 = My.Computer.FileSystem.ReadAllText(pstrBodyFileName, encShift)
+        If encBodyFile IsNot Nothing Then
+            strData1 = My.Computer.FileSystem.ReadAllText(strBodyFileName, encBodyFile)
             If bolUnicode = True Then
-                pclsFS.TextFileWrite(pstrBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.UTF8)
+                pclsFS.TextFileWrite(strBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.UTF8)
             Else
                 ' The text is re-encoded as Shift-JIS through a temp file, and the body file is
                 ' overwritten only if reading it back gives identical text. Text with characters
@@ -2274,12 +2268,12 @@ LocalERR:
                 pclsFS.TextFileWrite(tmpFilename, strData1, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
                 strData2 = pclsFS.TextFileReadAll(tmpFilename, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
                 If strData1 = strData2 Then
-                    pclsFS.TextFileWrite(pstrBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+                    pclsFS.TextFileWrite(strBodyFileName, strData1, False, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
                 End If
             End If
         End If
 
-        BodyFile.Text = pstrBodyFileName
+        BodyFile.Text = strBodyFileName
 
         ' EditMode 0 edits in the built-in modal editor. EditMode 1 opens the file in the
         ' associated editor and returns at once, so the placeholder cleanup below is not reached
@@ -2299,7 +2293,7 @@ LocalERR:
             Case 1
                 ' *** 関連付けられたエディタで本文ファイルを開く
 
-                pclsMF.ShellEx(pstrBodyFileName, "", MyFunction.SHEX.shexWSNormal, False, 0)
+                pclsMF.ShellEx(strBodyFileName, "", MyFunction.SHEX.shexWSNormal, False, 0)
 
                 Exit Sub
 
@@ -2363,11 +2357,6 @@ LocalERR:
         ' **** セレクトリストボックスの選択タイプによって
         ' **** オプションを切り替える
         ' *****************************************************************************
-        Dim bolOptionActivate As Boolean = False
-        Dim dateWorkC As Date = Nothing
-        Dim dateBuffer As Date = Nothing
-
-        dateBuffer = Now
 
 
         ' Everything is enabled first, and each case then disables what its type does not use.
@@ -2411,7 +2400,6 @@ LocalERR:
                 DateMOptType.Enabled = False
 
 
-                dateWorkC = DTP.Value
             Case 2
                 ' **** 月毎実行
                 Label1.Enabled = False
@@ -2423,7 +2411,6 @@ LocalERR:
                 DateMOptTypeLabel.Enabled = True
                 DateMOptType.Enabled = True
 
-                dateWorkC = DTP.Value
             Case 3
                 ' **** 年毎実行（フォールバック対応）
                 Label1.Enabled = False
@@ -2435,7 +2422,6 @@ LocalERR:
 
                 DateMOptTypeLabel.Enabled = False
                 DateMOptType.Enabled = False
-                dateWorkC = DTP.Value
 
             Case 4
                 ' **** 毎日実行
@@ -2448,7 +2434,6 @@ LocalERR:
 
                 DateMOptTypeLabel.Enabled = False
                 DateMOptType.Enabled = False
-                dateWorkC = DTP.Value
 
                 ' *********************************************************
                 ' **** 2.11 毎日実行では、プレ実行を不能とする
@@ -2492,17 +2477,17 @@ LocalERR:
     ' **** 本文ファイルキーをクリック時の動作
     ' *************************************************************
     Private Sub CKey_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CKey.Click
-        Dim pstrFilename As String = "", pstrFolder As String = "", pstrCut As String = ""
+        Dim strFilename As String = "", strFolder As String = "", strName As String = ""
 
-        pstrFilename = BodyFile.Text
-        If pstrFilename <> "" Then
+        strFilename = BodyFile.Text
+        If strFilename <> "" Then
             ' *** 指定がある場合
-            pstrFolder = pclsFS.GetFileInfo(pstrFilename, clsFileSystem.GFIII.FolderName)
-            pstrCut = pclsFS.GetFileInfo(pstrFilename, clsFileSystem.GFIII.Name)
+            strFolder = pclsFS.GetFileInfo(strFilename, clsFileSystem.GFIII.FolderName)
+            strName = pclsFS.GetFileInfo(strFilename, clsFileSystem.GFIII.Name)
             With OFD
                 .Title = "本文ファイルの選択"
-                .InitialDirectory = pstrFolder
-                .FileName = pstrCut
+                .InitialDirectory = strFolder
+                .FileName = strName
                 .DefaultExt = "txt"
                 .Filter = "Text files (*.txt)|*.txt"
                 ' *** .CheckFileExists = TRUEの場合は、存在しないファイルは選択できない。
@@ -2537,16 +2522,15 @@ LocalERR:
     ' **** 添付ファイルキーをクリック時の動作
     ' *************************************************************
     Private Sub Ckey2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Ckey2.Click
-        Dim pstrFilename As String = AttachFile.Text
 
         ' The default 6 (Yes, replace) applies when the field is empty. 2 is Cancel.
-        pintAttachFileReplace = 6
+        mintAttachFileReplace = MsgBoxResult.Yes
 
         ' 既に添付ファイルが指定されている場合
-        If pstrFilename <> "" Then
-            pintAttachFileReplace = MsgBox("既に指定されてる添付ファイルを置き換えますか？" & vbCrLf & "[はい] = 置き換え" & vbCrLf & "[いいえ] = 追加", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, My.Application.Info.Title)
+        If AttachFile.Text <> "" Then
+            mintAttachFileReplace = MsgBox("既に指定されてる添付ファイルを置き換えますか？" & vbCrLf & "[はい] = 置き換え" & vbCrLf & "[いいえ] = 追加", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, My.Application.Info.Title)
 
-            If pintAttachFileReplace = 2 Then
+            If mintAttachFileReplace = MsgBoxResult.Cancel Then
                 'キャンセル
                 Exit Sub
             End If
@@ -2599,7 +2583,7 @@ LocalERR:
             Case "添付ファイルの選択"
 
                 ' *** ファイルを追加操作している場合は、元のデータを保持
-                If pintAttachFileReplace = 7 And AttachFile.Text <> "" Then
+                If mintAttachFileReplace = MsgBoxResult.No And AttachFile.Text <> "" Then
                     strAttach = AttachFile.Text & ";"
                 End If
 
