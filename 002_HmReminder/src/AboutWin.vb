@@ -6,7 +6,7 @@ Friend Class AboutWin
 
 	Private Sub AboutWin_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		
-		Dim k As String
+		Dim strBuf As String
 		
 		'フォームの初期化
 		Me.Text = pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiFileDescription) & "のバージョン情報"
@@ -19,11 +19,11 @@ Friend Class AboutWin
         Call pclsCONTROL.Move(AppTitle, AppIcon.Location.X + AppIcon.Size.Width + 12, AppIcon.Location.Y, -1, -1)
 
 		'バージョン情報を表示する
-		k = "Version " & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiVerMajor) & "." & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiVerMinor) & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiVerBuild)
+		strBuf = "Version " & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiVerMajor) & "." & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiVerMinor) & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiVerBuild)
 		If pbolBetaFlg = True Then
-			k = k & pstrBetaString
+			strBuf = strBuf & pstrBetaString
 		End If
-		AppVer.Text = k
+		AppVer.Text = strBuf
         AppVer.AutoSize = True
         ' AutoSize is set first so that Size.Width already fits the new text. The label is then
         ' right-aligned, one FORMMARGIN from the client edge, and placed half a margin below the
@@ -35,8 +35,8 @@ Friend Class AboutWin
         Call pclsCONTROL.Move(_Label1_3, pclsCONTROL.FORMMARGIN, CInt(AppVer.Location.Y + AppVer.Height + (pclsCONTROL.FORMMARGIN / 2)), ClientSize.Width - pclsCONTROL.FORMMARGIN * 2, -1)
 
         AppCopyright.TextAlign = System.Drawing.ContentAlignment.BottomCenter
-        k = "reminder-author@mail.example" & vbCrLf & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiLegalCopyright)
-        AppCopyright.Text = k
+        strBuf = "reminder-author@mail.example" & vbCrLf & pclsMF.GetMyFileInfo(MyFunction.GMFI.gmfiLegalCopyright)
+        AppCopyright.Text = strBuf
         AppCopyright.AutoSize = True
         ' Centred horizontally. For example, a client width of 344 and a label width of 200 give X
         ' = 72.
@@ -93,8 +93,8 @@ Friend Class AboutWin
 
     Private Sub VCKey_Click(sender As Object, e As EventArgs) Handles VCKey.Click
 
-        Dim pclsVERSION As New clsVersion
-        With pclsVERSION
+        Dim wclsVERSION As New clsVersion
+        With wclsVERSION
             .VersionCheckScriptPath = My.Application.Info.DirectoryPath & "\" & "hmrem_hmvc.vbs"
             .SoftwareTitle = My.Application.Info.Description
             ' Major, minor and build are joined with no separator. This differs from the displayed
