@@ -203,7 +203,7 @@ Public Class EditBackupWin
             strFilename = CStr(pclsFS.GetFileInfo(strFilelist(intCnt), clsFileSystem.GFIII.Name))
             ' Only names of the form hmreminder20nn…ini are listed, so the current hmreminder.ini
             ' never appears and cannot be deleted or restored from here.
-            If CStr(strFilename) Like "hmreminder20[0-9][0-9]*.ini" Then
+            If strFilename Like "hmreminder20[0-9][0-9]*.ini" Then
                 ' The timestamp starts after the 10 letters of "hmreminder" and is 14 digits, for
                 ' example hmreminder20150304123005.ini gives 20150304123005 and the item
                 ' "2015年03月04日 12時30分05秒".
