@@ -147,7 +147,6 @@ ENDERRORPROC:
     End Sub
 
     Private Sub RKey_Click(sender As Object, e As EventArgs) Handles RKey.Click
-        Dim wstrBuf() As String = {}
         Dim wlstItem As ListViewItem = Nothing
         Dim widxRem As Integer = 0
 
