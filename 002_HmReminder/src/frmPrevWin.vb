@@ -24,7 +24,6 @@ Public Class frmPrevWin
 
     Private Sub frmPrevWin_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim tmpText As String
-        Dim objFont As Font
 
         'フォームの位置を復元
         tmpText = ""
@@ -40,8 +39,7 @@ Public Class frmPrevWin
         Me.Height = CInt(tmpText)
 
         pclsCONTROL.Move(PrevArea, 0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
-        objFont = New Font(psttEnvInfo.BPFontName, CType(psttEnvInfo.BPFontSize, Single))
-        PrevArea.Font = objFont
+        PrevArea.Font = New Font(psttEnvInfo.BPFontName, CType(psttEnvInfo.BPFontSize, Single))
 
         '本文ファイルの内容を表示
         ReadBodyFile()
