@@ -858,11 +858,9 @@ Public Class frmSetupWin
             strWk3 = "　データフォルダが変更されています。" & vbNewLine
             strWk3 = strWk3 & "　設定ファイルや本文ファイルなどを指定フォルダに移動しても"
             strWk3 = strWk3 & "よろしいですか？"
-            ' Question is 32, OkCancel is 1 and AbortRetryIgnore is 2. ORing 1 and 2 gives 3,
-            ' which is YesNoCancel, so the box shows Yes, No and Cancel and Yes is a possible
-            ' result. Any answer other than Yes leaves every file where it is and re-enables the
-            ' timer.
-            If MsgBoxResult.Yes <> MsgBox(strWk3, MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore, My.Application.Info.Title) Then
+            ' The box shows Yes, No and Cancel. Any answer other than Yes leaves every file where it
+            ' is and re-enables the timer.
+            If MsgBoxResult.Yes <> MsgBox(strWk3, MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, My.Application.Info.Title) Then
                 Me.DataFolder.Focus()
                 'リマインダの凍結を解除する
                 MainWin.RemTimer.Enabled = True
