@@ -1187,14 +1187,14 @@ Public Class frmSetupWin
         Dim ret As System.Windows.Forms.DialogResult
         Dim strFolder As String = ""
         Dim intPos As Integer
-        Dim dbl As Double
+        Dim dblAttr As Double
         With Me.FBD
             .Description = "　データファイルを保存するフォルダを指定してください。"
             strFolder = Me.DataFolder.Text
             ' Walks up the path until FolderCheck succeeds, so the browser opens at the nearest
             ' level that passes. For example, "C:\a\b\missing" becomes "C:\a\b". Without a
             ' backslash the loop stops and the remaining string is used.
-            Do Until pclsMF.FolderCheck(strFolder, dbl)
+            Do Until pclsMF.FolderCheck(strFolder, dblAttr)
                 intPos = InStrRev(strFolder, "\")
                 If intPos = 0 Then Exit Do
                 strFolder = Microsoft.VisualBasic.Left(strFolder, intPos - 1)
