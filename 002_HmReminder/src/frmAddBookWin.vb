@@ -32,31 +32,31 @@ Public Class frmAddBookWin
 
     Private Sub frmAddBookWin_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim ii As Integer
-        Dim stt As String = ""
+        Dim strBuf As String = ""
         Dim arrRes() As String = {}
         Dim arrNode() As TreeNode
 
         ' ウィンドウの位置を復元
-        pclsREG.GetINIValue("AddBook", "Left", frmRemWin.Left, stt, pstrRemFilename)
-        Left = CInt(stt)
-        pclsREG.GetINIValue("AddBook", "Top", frmRemWin.Top, stt, pstrRemFilename)
-        Top = CInt(stt)
-        pclsREG.GetINIValue("AddBook", "Width", Width, stt, pstrRemFilename)
-        Width = CInt(stt)
-        pclsREG.GetINIValue("AddBook", "Height", Height, stt, pstrRemFilename)
-        Height = CInt(stt)
+        pclsREG.GetINIValue("AddBook", "Left", frmRemWin.Left, strBuf, pstrRemFilename)
+        Left = CInt(strBuf)
+        pclsREG.GetINIValue("AddBook", "Top", frmRemWin.Top, strBuf, pstrRemFilename)
+        Top = CInt(strBuf)
+        pclsREG.GetINIValue("AddBook", "Width", Width, strBuf, pstrRemFilename)
+        Width = CInt(strBuf)
+        pclsREG.GetINIValue("AddBook", "Height", Height, strBuf, pstrRemFilename)
+        Height = CInt(strBuf)
         ' The default splitter position is 40% of the width, e.g. 200 for a width of 500.
-        pclsREG.GetINIValue("AddBook", "Splitter", Width * 0.4, stt, pstrRemFilename)
-        MainPanel.SplitterDistance = CInt(stt)
+        pclsREG.GetINIValue("AddBook", "Splitter", Width * 0.4, strBuf, pstrRemFilename)
+        MainPanel.SplitterDistance = CInt(strBuf)
 
         Text = "リマインダアドレス帳"
 
         ' ListView の設定
         ListView.Columns.Clear()
-        pclsREG.GetINIValue("AddBook", "Col1", 100, stt, pstrRemFilename)
-        ListView.Columns.Add("名前", CInt(stt), HorizontalAlignment.Left)
-        pclsREG.GetINIValue("AddBook", "Col2", 100, stt, pstrRemFilename)
-        ListView.Columns.Add("メールアドレス", CInt(stt), HorizontalAlignment.Left)
+        pclsREG.GetINIValue("AddBook", "Col1", 100, strBuf, pstrRemFilename)
+        ListView.Columns.Add("名前", CInt(strBuf), HorizontalAlignment.Left)
+        pclsREG.GetINIValue("AddBook", "Col2", 100, strBuf, pstrRemFilename)
+        ListView.Columns.Add("メールアドレス", CInt(strBuf), HorizontalAlignment.Left)
         ' 画面サイズを変更
         frmAddBookWin_Resize(sender, e)
 
@@ -74,9 +74,9 @@ Public Class frmAddBookWin
         ReDim arrNode(-1)
         ' Runs after ReadAddbook because the nodes must exist before they can be expanded.
         For ii = 0 To pclsCONTROL.GetTreeViewAllNodes(TreeView, arrNode) - 1
-            stt = ""
-            pclsREG.GetINIValue("AddBook", arrNode(ii).Name, "0", stt, pstrRemFilename)
-            If (stt = "1") Then
+            strBuf = ""
+            pclsREG.GetINIValue("AddBook", arrNode(ii).Name, "0", strBuf, pstrRemFilename)
+            If (strBuf = "1") Then
                 arrNode(ii).Expand()
             End If
         Next ii
