@@ -83,7 +83,7 @@ Public Class frmAddBookWin
     End Sub
 
     Private Sub ReadAddbook()
-        Dim tt As String = ""
+        Dim strBuf As String = ""
         Dim ext As String = ""
         Dim nd As TreeNode = Nothing
         Dim rnd As TreeNode = Nothing
@@ -93,41 +93,41 @@ Public Class frmAddBookWin
         Dim ii As Integer
 
         'アドレス帳データ
-        tt = pclsFS.TextFileReadAll(psttTKInfo.HomeDir & "\AdrBook.txt", clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+        strBuf = pclsFS.TextFileReadAll(psttTKInfo.HomeDir & "\AdrBook.txt", clsFileSystem.FILEENCODETYPE.SHIFTJIS)
         ext = pclsFS.TextFileReadAll(psttTKInfo.HomeDir & "\ExtAdrBook.txt", clsFileSystem.FILEENCODETYPE.SHIFTJIS)
         ' The two files are joined with no line break between them, so AdrBook.txt must end with
         ' CrLf or its last line merges with the first line of ExtAdrBook.txt.
-        tt = tt & ext
-        If (tt <> "") Then
+        strBuf = strBuf & ext
+        If (strBuf <> "") Then
             ' If both files are empty, the buffer stays empty and the tree holds only the ROOT
             ' node.
-            marrAddBuf = Split(tt, vbCrLf)              ' 改行コードで分割
+            marrAddBuf = Split(strBuf, vbCrLf)              ' 改行コードで分割
         End If
         rnd = TreeView.Nodes.Add("ROOT", "アドレス帳", 0, 0)
         For ii = 0 To UBound(marrAddBuf)
             ' The first empty line ends the book, so a blank line in AdrBook.txt hides everything
             ' after it, including ExtAdrBook.txt.
             If (marrAddBuf(ii) = "") Then Exit For
-            tt = ""
+            strBuf = ""
             ext = ""
-            tt = marrAddBuf(ii)
-            If (tt Like "G# *") Then                                    ' グループ（シート）デリミタ
+            strBuf = marrAddBuf(ii)
+            If (strBuf Like "G# *") Then                                    ' グループ（シート）デリミタ
                 ' "G# *" allows exactly one digit before the space, so the level is 0 to 9; for
-                ' "G2 Sales", Mid(tt, 2, 3 - 2) gives "2".
-                laystp = CInt(Val(Mid(tt, 2, InStr(1, tt, " ", CompareMethod.Text) - 2)))
+                ' "G2 Sales", Mid(strBuf, 2, 3 - 2) gives "2".
+                laystp = CInt(Val(Mid(strBuf, 2, InStr(1, strBuf, " ", CompareMethod.Text) - 2)))
                 If (laystp = 0) Then
-                    pos = InStr(1, tt, " ", CompareMethod.Text)
-                    ext = Mid(tt, pos + 2)
+                    pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                    ext = Mid(strBuf, pos + 2)
                     ' The character right after the space is a marker; a value of 1 stops reading,
                     ' and the node name keeps it so TreeView_AfterSelect can test for ChrW(2).
-                    If (Asc(Mid(tt, pos + 1, 1)) = 1) Then
+                    If (Asc(Mid(strBuf, pos + 1, 1)) = 1) Then
                         Exit For
                     End If
                     pos = InStr(1, ext, vbTab, CompareMethod.Text)
                     ' The key is the whole line plus the level, and its second tab field names the
                     ' file loaded when a group below it is selected. The text up to the first tab
                     ' is shown, so this line must contain a tab or Mid fails on a length of -1.
-                    rnd = TreeView.Nodes.Add(tt & laystp, Mid(ext, 1, pos - 1), 0, 0)
+                    rnd = TreeView.Nodes.Add(strBuf & laystp, Mid(ext, 1, pos - 1), 0, 0)
                     nd = Nothing
                 Else
                     If (Not nd Is Nothing) Then
@@ -137,12 +137,12 @@ Public Class frmAddBookWin
                             laystpBak = CInt(Val(Mid(nd.Name, 2, 1)))
                             If (laystpBak = laystp) Then    ' 同じ階層にノード追加・・・(default)
                                 nd = nd.Parent
-                                pos = InStr(1, tt, " ", CompareMethod.Text)
-                                nd = nd.Nodes.Add(tt, Mid(tt, pos + 1), 1, 1)
+                                pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                                nd = nd.Nodes.Add(strBuf, Mid(strBuf, pos + 1), 1, 1)
                                 Exit Do
                             ElseIf (laystpBak < laystp) Then    ' 下の階層へノード追加
-                                pos = InStr(1, tt, " ", CompareMethod.Text)
-                                nd = nd.Nodes.Add(tt, Mid(tt, pos + 1), 1, 1)
+                                pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                                nd = nd.Nodes.Add(strBuf, Mid(strBuf, pos + 1), 1, 1)
                                 Exit Do
                             ElseIf (laystpBak > laystp) Then    ' 上の階層へノード追加
                                 ' Climbs one step per pass until it reaches a node at the same or
@@ -151,8 +151,8 @@ Public Class frmAddBookWin
                             End If
                         Loop
                     Else
-                        pos = InStr(1, tt, " ", CompareMethod.Text)
-                        nd = rnd.Nodes.Add(tt, Mid(tt, pos + 1), 1, 1)
+                        pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                        nd = rnd.Nodes.Add(strBuf, Mid(strBuf, pos + 1), 1, 1)
                     End If
                 End If
             End If
