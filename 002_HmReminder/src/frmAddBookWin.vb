@@ -176,14 +176,14 @@ Public Class frmAddBookWin
     Private Sub TreeView_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles TreeView.AfterSelect
         Dim selNodeName As String = ""
         Dim pos As Integer = 0
-        Dim rnd As String = ""
+        Dim strBuf As String = ""
         Dim nd As TreeNode = Nothing
         Dim rnd1 As TreeNode = Nothing
         Dim rnd2 As TreeNode = Nothing
         Dim arrRes() As String = {}
         Dim seldata() As String = {}
         Dim sel_fg As Boolean = False               ' 選択
-        Dim root_flg As Boolean = False
+        Dim group_flg As Boolean = False
 
         selNodeName = TreeView.SelectedNode.Name
         rnd1 = TreeView.SelectedNode.Parent
@@ -207,26 +207,26 @@ Public Class frmAddBookWin
         ' Groups under a top-level group list their contacts from that group's own file, and the
         ' main buffer is swapped out for the duration.
         If (rnd1.Name <> "ROOT") Then
-            rnd = rnd1.Name
-            pos = InStr(1, rnd, vbTab, CompareMethod.Text)
-            rnd = Mid(rnd, pos + 1)
-            pos = InStr(1, rnd, vbTab, CompareMethod.Text)
+            strBuf = rnd1.Name
+            pos = InStr(1, strBuf, vbTab, CompareMethod.Text)
+            strBuf = Mid(strBuf, pos + 1)
+            pos = InStr(1, strBuf, vbTab, CompareMethod.Text)
             ' The top node name needs at least two tabs, or Mid fails on a length of -1.
-            rnd = Mid(rnd, 1, pos - 1)
+            strBuf = Mid(strBuf, 1, pos - 1)
             ReDim seldata(marrAddBuf.Length - 1)
             Array.Copy(marrAddBuf, seldata, marrAddBuf.Length)
 
             Array.Clear(marrAddBuf, 0, marrAddBuf.Length)
 
             ' A path without a drive (":\") is taken as relative to HomeDir.
-            If (InStr(1, rnd, ":\", CompareMethod.Text) = 0) Then
-                rnd = psttTKInfo.HomeDir & "\" & rnd
+            If (InStr(1, strBuf, ":\", CompareMethod.Text) = 0) Then
+                strBuf = psttTKInfo.HomeDir & "\" & strBuf
             End If
 
             ' アドレス帳データ
-            rnd = pclsFS.TextFileReadAll(rnd, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
-            If (rnd <> "") Then
-                marrAddBuf = Split(rnd, vbCrLf)     '改行コードで分割
+            strBuf = pclsFS.TextFileReadAll(strBuf, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+            If (strBuf <> "") Then
+                marrAddBuf = Split(strBuf, vbCrLf)     '改行コードで分割
             End If
             sel_fg = True
         End If
@@ -260,7 +260,7 @@ Public Class frmAddBookWin
             Next pos
         Else
             For pos = 0 To marrAddBuf.Length - 1
-                If (root_flg = True) Then
+                If (group_flg = True) Then
                     If (marrAddBuf(pos) Like "G# *") Then
                         Exit For            ' 終了
                     ElseIf ("" <> marrAddBuf(pos)) Then
@@ -275,7 +275,7 @@ Public Class frmAddBookWin
                 ' listing starts on the next line. In a loaded group file, the group line must
                 ' match the line in AdrBook.txt exactly.
                 If (selNodeName = marrAddBuf(pos)) Then
-                    root_flg = True
+                    group_flg = True
                 End If
             Next pos
         End If
