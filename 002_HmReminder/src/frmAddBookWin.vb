@@ -33,7 +33,6 @@ Public Class frmAddBookWin
     Private Sub frmAddBookWin_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim ii As Integer
         Dim strBuf As String = ""
-        Dim arrRes() As String = {}
         Dim arrNode() As TreeNode
 
         ' ウィンドウの位置を復元
@@ -177,7 +176,6 @@ Public Class frmAddBookWin
         Dim selNodeName As String = ""
         Dim pos As Integer = 0
         Dim strBuf As String = ""
-        Dim nd As TreeNode = Nothing
         Dim rnd1 As TreeNode = Nothing
         Dim rnd2 As TreeNode = Nothing
         Dim arrRes() As String = {}
