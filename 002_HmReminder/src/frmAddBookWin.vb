@@ -3,7 +3,6 @@ Option Explicit On
 Public Class frmAddBookWin
 
     Private marrAddBuf() As String = {}             ' アドレス帳バッファ
-    Private marrExAddBuf() As String = {}           ' 拡張用アドレス帳バッファ
 
     Private Sub frmAddBookWin_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Dim ii As Integer
