@@ -1,7 +1,7 @@
 Imports HmReminder
 
 ''' <summary>
-''' H3: MainWin's RemTimer tick hands the due reminders to the mail client stand-in, and the
+''' MainWin's RemTimer tick hands the due reminders to the mail client stand-in, and the
 ''' routines it rests on (MakeNextRunDate, CheckSkip, CheckRunDate, the retry count).
 ''' </summary>
 Public Class FireTests
