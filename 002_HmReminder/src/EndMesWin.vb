@@ -109,10 +109,10 @@ Public Class EndMesWin
         Dim strRes As String = ""
 
         Dim TargetTime As DateTime = Nothing
-        Dim NowTime As DateTime = Nothing
+        Dim NextRunTime As DateTime = Nothing
 
         ListBox1.Items.Clear()
-        NowTime = GetNextRunDate()
+        NextRunTime = GetNextRunDate()
 
         With psttRemInfo
             For i As Integer = 0 To .Length - 1
@@ -130,8 +130,8 @@ Public Class EndMesWin
                     End If
 
                     ' Only reminders due before the next run are listed, since a negative minute
-                    ' difference means TargetTime comes earlier than NowTime.
-                    If DateDiff(DateInterval.Minute, NowTime, TargetTime) < 0 Then
+                    ' difference means TargetTime comes earlier than NextRunTime.
+                    If DateDiff(DateInterval.Minute, NextRunTime, TargetTime) < 0 Then
 
                         strRes = ""
 
