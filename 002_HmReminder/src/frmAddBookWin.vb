@@ -3,7 +3,6 @@ Option Explicit On
 Public Class frmAddBookWin
 
     Private marrAddBuf() As String = {}             ' アドレス帳バッファ
-    Private marrExAddBuf() As String = {}           ' 拡張用アドレス帳バッファ
 
     Private Sub frmAddBookWin_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Dim ii As Integer
@@ -32,31 +31,30 @@ Public Class frmAddBookWin
 
     Private Sub frmAddBookWin_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim ii As Integer
-        Dim stt As String = ""
-        Dim arrRes() As String = {}
+        Dim strBuf As String = ""
         Dim arrNode() As TreeNode
 
         ' ウィンドウの位置を復元
-        pclsREG.GetINIValue("AddBook", "Left", frmRemWin.Left, stt, pstrRemFilename)
-        Left = CInt(stt)
-        pclsREG.GetINIValue("AddBook", "Top", frmRemWin.Top, stt, pstrRemFilename)
-        Top = CInt(stt)
-        pclsREG.GetINIValue("AddBook", "Width", Width, stt, pstrRemFilename)
-        Width = CInt(stt)
-        pclsREG.GetINIValue("AddBook", "Height", Height, stt, pstrRemFilename)
-        Height = CInt(stt)
+        pclsREG.GetINIValue("AddBook", "Left", frmRemWin.Left, strBuf, pstrRemFilename)
+        Left = CInt(strBuf)
+        pclsREG.GetINIValue("AddBook", "Top", frmRemWin.Top, strBuf, pstrRemFilename)
+        Top = CInt(strBuf)
+        pclsREG.GetINIValue("AddBook", "Width", Width, strBuf, pstrRemFilename)
+        Width = CInt(strBuf)
+        pclsREG.GetINIValue("AddBook", "Height", Height, strBuf, pstrRemFilename)
+        Height = CInt(strBuf)
         ' The default splitter position is 40% of the width, e.g. 200 for a width of 500.
-        pclsREG.GetINIValue("AddBook", "Splitter", Width * 0.4, stt, pstrRemFilename)
-        MainPanel.SplitterDistance = CInt(stt)
+        pclsREG.GetINIValue("AddBook", "Splitter", Width * 0.4, strBuf, pstrRemFilename)
+        MainPanel.SplitterDistance = CInt(strBuf)
 
         Text = "リマインダアドレス帳"
 
         ' ListView の設定
         ListView.Columns.Clear()
-        pclsREG.GetINIValue("AddBook", "Col1", 100, stt, pstrRemFilename)
-        ListView.Columns.Add("名前", CInt(stt), HorizontalAlignment.Left)
-        pclsREG.GetINIValue("AddBook", "Col2", 100, stt, pstrRemFilename)
-        ListView.Columns.Add("メールアドレス", CInt(stt), HorizontalAlignment.Left)
+        pclsREG.GetINIValue("AddBook", "Col1", 100, strBuf, pstrRemFilename)
+        ListView.Columns.Add("名前", CInt(strBuf), HorizontalAlignment.Left)
+        pclsREG.GetINIValue("AddBook", "Col2", 100, strBuf, pstrRemFilename)
+        ListView.Columns.Add("メールアドレス", CInt(strBuf), HorizontalAlignment.Left)
         ' 画面サイズを変更
         frmAddBookWin_Resize(sender, e)
 
@@ -74,16 +72,16 @@ Public Class frmAddBookWin
         ReDim arrNode(-1)
         ' Runs after ReadAddbook because the nodes must exist before they can be expanded.
         For ii = 0 To pclsCONTROL.GetTreeViewAllNodes(TreeView, arrNode) - 1
-            stt = ""
-            pclsREG.GetINIValue("AddBook", arrNode(ii).Name, "0", stt, pstrRemFilename)
-            If (stt = "1") Then
+            strBuf = ""
+            pclsREG.GetINIValue("AddBook", arrNode(ii).Name, "0", strBuf, pstrRemFilename)
+            If (strBuf = "1") Then
                 arrNode(ii).Expand()
             End If
         Next ii
     End Sub
 
     Private Sub ReadAddbook()
-        Dim tt As String = ""
+        Dim strBuf As String = ""
         Dim ext As String = ""
         Dim nd As TreeNode = Nothing
         Dim rnd As TreeNode = Nothing
@@ -93,41 +91,41 @@ Public Class frmAddBookWin
         Dim ii As Integer
 
         'アドレス帳データ
-        tt = pclsFS.TextFileReadAll(psttTKInfo.HomeDir & "\AdrBook.txt", clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+        strBuf = pclsFS.TextFileReadAll(psttTKInfo.HomeDir & "\AdrBook.txt", clsFileSystem.FILEENCODETYPE.SHIFTJIS)
         ext = pclsFS.TextFileReadAll(psttTKInfo.HomeDir & "\ExtAdrBook.txt", clsFileSystem.FILEENCODETYPE.SHIFTJIS)
         ' The two files are joined with no line break between them, so AdrBook.txt must end with
         ' CrLf or its last line merges with the first line of ExtAdrBook.txt.
-        tt = tt & ext
-        If (tt <> "") Then
+        strBuf = strBuf & ext
+        If (strBuf <> "") Then
             ' If both files are empty, the buffer stays empty and the tree holds only the ROOT
             ' node.
-            marrAddBuf = Split(tt, vbCrLf)              ' 改行コードで分割
+            marrAddBuf = Split(strBuf, vbCrLf)              ' 改行コードで分割
         End If
         rnd = TreeView.Nodes.Add("ROOT", "アドレス帳", 0, 0)
         For ii = 0 To UBound(marrAddBuf)
             ' The first empty line ends the book, so a blank line in AdrBook.txt hides everything
             ' after it, including ExtAdrBook.txt.
             If (marrAddBuf(ii) = "") Then Exit For
-            tt = ""
+            strBuf = ""
             ext = ""
-            tt = marrAddBuf(ii)
-            If (tt Like "G# *") Then                                    ' グループ（シート）デリミタ
+            strBuf = marrAddBuf(ii)
+            If (strBuf Like "G# *") Then                                    ' グループ（シート）デリミタ
                 ' "G# *" allows exactly one digit before the space, so the level is 0 to 9; for
-                ' "G2 Sales", Mid(tt, 2, 3 - 2) gives "2".
-                laystp = CInt(Val(Mid(tt, 2, InStr(1, tt, " ", CompareMethod.Text) - 2)))
+                ' "G2 Sales", Mid(strBuf, 2, 3 - 2) gives "2".
+                laystp = CInt(Val(Mid(strBuf, 2, InStr(1, strBuf, " ", CompareMethod.Text) - 2)))
                 If (laystp = 0) Then
-                    pos = InStr(1, tt, " ", CompareMethod.Text)
-                    ext = Mid(tt, pos + 2)
+                    pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                    ext = Mid(strBuf, pos + 2)
                     ' The character right after the space is a marker; a value of 1 stops reading,
                     ' and the node name keeps it so TreeView_AfterSelect can test for ChrW(2).
-                    If (Asc(Mid(tt, pos + 1, 1)) = 1) Then
+                    If (Asc(Mid(strBuf, pos + 1, 1)) = 1) Then
                         Exit For
                     End If
                     pos = InStr(1, ext, vbTab, CompareMethod.Text)
                     ' The key is the whole line plus the level, and its second tab field names the
                     ' file loaded when a group below it is selected. The text up to the first tab
                     ' is shown, so this line must contain a tab or Mid fails on a length of -1.
-                    rnd = TreeView.Nodes.Add(tt & laystp, Mid(ext, 1, pos - 1), 0, 0)
+                    rnd = TreeView.Nodes.Add(strBuf & laystp, Mid(ext, 1, pos - 1), 0, 0)
                     nd = Nothing
                 Else
                     If (Not nd Is Nothing) Then
@@ -137,12 +135,12 @@ Public Class frmAddBookWin
                             laystpBak = CInt(Val(Mid(nd.Name, 2, 1)))
                             If (laystpBak = laystp) Then    ' 同じ階層にノード追加・・・(default)
                                 nd = nd.Parent
-                                pos = InStr(1, tt, " ", CompareMethod.Text)
-                                nd = nd.Nodes.Add(tt, Mid(tt, pos + 1), 1, 1)
+                                pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                                nd = nd.Nodes.Add(strBuf, Mid(strBuf, pos + 1), 1, 1)
                                 Exit Do
                             ElseIf (laystpBak < laystp) Then    ' 下の階層へノード追加
-                                pos = InStr(1, tt, " ", CompareMethod.Text)
-                                nd = nd.Nodes.Add(tt, Mid(tt, pos + 1), 1, 1)
+                                pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                                nd = nd.Nodes.Add(strBuf, Mid(strBuf, pos + 1), 1, 1)
                                 Exit Do
                             ElseIf (laystpBak > laystp) Then    ' 上の階層へノード追加
                                 ' Climbs one step per pass until it reaches a node at the same or
@@ -151,8 +149,8 @@ Public Class frmAddBookWin
                             End If
                         Loop
                     Else
-                        pos = InStr(1, tt, " ", CompareMethod.Text)
-                        nd = rnd.Nodes.Add(tt, Mid(tt, pos + 1), 1, 1)
+                        pos = InStr(1, strBuf, " ", CompareMethod.Text)
+                        nd = rnd.Nodes.Add(strBuf, Mid(strBuf, pos + 1), 1, 1)
                     End If
                 End If
             End If
@@ -176,14 +174,13 @@ Public Class frmAddBookWin
     Private Sub TreeView_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles TreeView.AfterSelect
         Dim selNodeName As String = ""
         Dim pos As Integer = 0
-        Dim rnd As String = ""
-        Dim nd As TreeNode = Nothing
+        Dim strBuf As String = ""
         Dim rnd1 As TreeNode = Nothing
         Dim rnd2 As TreeNode = Nothing
         Dim arrRes() As String = {}
         Dim seldata() As String = {}
         Dim sel_fg As Boolean = False               ' 選択
-        Dim root_flg As Boolean = False
+        Dim group_flg As Boolean = False
 
         selNodeName = TreeView.SelectedNode.Name
         rnd1 = TreeView.SelectedNode.Parent
@@ -207,26 +204,26 @@ Public Class frmAddBookWin
         ' Groups under a top-level group list their contacts from that group's own file, and the
         ' main buffer is swapped out for the duration.
         If (rnd1.Name <> "ROOT") Then
-            rnd = rnd1.Name
-            pos = InStr(1, rnd, vbTab, CompareMethod.Text)
-            rnd = Mid(rnd, pos + 1)
-            pos = InStr(1, rnd, vbTab, CompareMethod.Text)
+            strBuf = rnd1.Name
+            pos = InStr(1, strBuf, vbTab, CompareMethod.Text)
+            strBuf = Mid(strBuf, pos + 1)
+            pos = InStr(1, strBuf, vbTab, CompareMethod.Text)
             ' The top node name needs at least two tabs, or Mid fails on a length of -1.
-            rnd = Mid(rnd, 1, pos - 1)
+            strBuf = Mid(strBuf, 1, pos - 1)
             ReDim seldata(marrAddBuf.Length - 1)
             Array.Copy(marrAddBuf, seldata, marrAddBuf.Length)
 
             Array.Clear(marrAddBuf, 0, marrAddBuf.Length)
 
             ' A path without a drive (":\") is taken as relative to HomeDir.
-            If (InStr(1, rnd, ":\", CompareMethod.Text) = 0) Then
-                rnd = psttTKInfo.HomeDir & "\" & rnd
+            If (InStr(1, strBuf, ":\", CompareMethod.Text) = 0) Then
+                strBuf = psttTKInfo.HomeDir & "\" & strBuf
             End If
 
             ' アドレス帳データ
-            rnd = pclsFS.TextFileReadAll(rnd, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
-            If (rnd <> "") Then
-                marrAddBuf = Split(rnd, vbCrLf)     '改行コードで分割
+            strBuf = pclsFS.TextFileReadAll(strBuf, clsFileSystem.FILEENCODETYPE.SHIFTJIS)
+            If (strBuf <> "") Then
+                marrAddBuf = Split(strBuf, vbCrLf)     '改行コードで分割
             End If
             sel_fg = True
         End If
@@ -260,7 +257,7 @@ Public Class frmAddBookWin
             Next pos
         Else
             For pos = 0 To marrAddBuf.Length - 1
-                If (root_flg = True) Then
+                If (group_flg = True) Then
                     If (marrAddBuf(pos) Like "G# *") Then
                         Exit For            ' 終了
                     ElseIf ("" <> marrAddBuf(pos)) Then
@@ -275,7 +272,7 @@ Public Class frmAddBookWin
                 ' listing starts on the next line. In a loaded group file, the group line must
                 ' match the line in AdrBook.txt exactly.
                 If (selNodeName = marrAddBuf(pos)) Then
-                    root_flg = True
+                    group_flg = True
                 End If
             Next pos
         End If
