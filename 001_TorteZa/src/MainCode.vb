@@ -55,7 +55,7 @@ Partial Module MainCode
     Public Const SMTO_ABORTIFHUNG = &H2
     Public Const SMTO_BLOCK = &H1
 
-    Public pintScaleW As Double = 1
+    Public pdblScaleW As Double = 1
     'コントロール系の定数------------------------
     REM グローバル変数 ========================================================================
     Public pobjMF As New MyFunction

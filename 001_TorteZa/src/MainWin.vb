@@ -87,7 +87,7 @@ Partial Public Class MainWin
         If ScaleLabel.Width <> 71 Then dblScaleW = ScaleLabel.Width / 71
         ' ScaleLabel is 71 pixels wide at the design font. Its real width gives the scale for all
         ' sizes. For example, a width of 142 gives 2.0, so the form starts at 900 by 800.
-        pintScaleW = dblScaleW
+        pdblScaleW = dblScaleW
         pclsCONTROL.SIZEPARAM = dblScaleW
 
 
@@ -110,8 +110,8 @@ Partial Public Class MainWin
         pbolX64Flg = pobjMF.IsX64()
 
         '***** フォームのサイズ、位置の設定 *****
-        Me.Width = 450 * pintScaleW
-        Me.Height = 400 * pintScaleW
+        Me.Width = 450 * pdblScaleW
+        Me.Height = 400 * pdblScaleW
 
         pobjMF.MoveDesktopCenter(Me)
 
@@ -1297,7 +1297,7 @@ ErrorHandle:
             InfoPanel.Visible = False
             InstallPanel.Visible = True
         Else
-            Dim strLogInfo2 As String
+            Dim strLogInfo As String
 
             InfoLabel.Text = "レジストリ情報を設定しています..."
             My.Application.DoEvents()
@@ -1307,7 +1307,7 @@ ErrorHandle:
             Dim intRegValueNum As Integer
             Dim strValue As String
 
-            strLogInfo2 = ""
+            strLogInfo = ""
             For intI = 1 To MAXSETUPFILES
                 With psttSetup.Regs(intI)
                     If .RegHKey = "" Then Exit For
@@ -1317,7 +1317,7 @@ ErrorHandle:
                     intRegValueNum = 0
                     strValue = ""
 
-                    strLogInfo2 = ""
+                    strLogInfo = ""
                     Dim bolChangeFlg As Boolean = False
 
                     If .RegHKey <> "" And .RegSection <> "" And .RegType <> "" Then
@@ -1379,8 +1379,8 @@ ErrorHandle:
                                                 ' The log keeps the value from before the change,
                                                 ' not the new one; the uninstall does not replay REG
                                                 ' lines.
-                                                strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & intRegValueNum
-                                                InfoLog(strLogInfo2)
+                                                strLogInfo = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & intRegValueNum
+                                                InfoLog(strLogInfo)
                                                 strMsg = strMsg & "　レジストリの変更を行いました。" & vbCrLf
                                             Else
                                                 strMsg = strMsg & "　レジストリの変更が正常に行えませんでした。" & vbCrLf
@@ -1388,8 +1388,8 @@ ErrorHandle:
 
                                         Case "REG_SZ"
                                             If pobjMF.RegistrySave(.RegKey, strRegValue) Then
-                                                strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & strValue
-                                                InfoLog(strLogInfo2)
+                                                strLogInfo = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & strValue
+                                                InfoLog(strLogInfo)
                                                 strMsg = strMsg & "　レジストリの変更を行いました。" & vbCrLf
                                             Else
                                                 strMsg = strMsg & "　レジストリの変更が正常に行えませんでした。" & vbCrLf
@@ -1408,14 +1408,14 @@ ErrorHandle:
                                 Select Case .RegType
                                     Case "REG_DWORD"
                                         If pobjMF.RegistrySave(.RegKey, intI2) Then
-                                            strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & intRegValueNum
-                                            InfoLog(strLogInfo2)
+                                            strLogInfo = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & intRegValueNum
+                                            InfoLog(strLogInfo)
                                         End If
 
                                     Case "REG_SZ"
                                         If pobjMF.RegistrySave(.RegKey, strRegValue) Then
-                                            strLogInfo2 = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & strValue
-                                            InfoLog(strLogInfo2)
+                                            strLogInfo = "REG," & .RegHKey & "," & .RegSection & "," & .RegKey & "," & strValue
+                                            InfoLog(strLogInfo)
                                         End If
                                 End Select
                             End If
@@ -1429,8 +1429,8 @@ ErrorHandle:
             For intI = 1 To MAXSETUPFILES
                 With psttSetup.RemoveRegs(intI)
                     If .RegHKey = "" Then Exit For
-                    strLogInfo2 = "REMOVEREG," & .RegHKey & "," & .RegSection & "," & .RegKey
-                    InfoLog(strLogInfo2)
+                    strLogInfo = "REMOVEREG," & .RegHKey & "," & .RegSection & "," & .RegKey
+                    InfoLog(strLogInfo)
                 End With
             Next
 
@@ -1477,8 +1477,8 @@ ErrorHandle:
                             strMsg = strMsg & "　スタートアップメニューへの登録に失敗しました。" & vbCrLf
                             MsgBox(strMsg, MsgBoxStyle.Information, Me.Text)
                         Else
-                            strLogInfo2 = "MAKESICON," & strLine
-                            InfoLog(strLogInfo2)
+                            strLogInfo = "MAKESICON," & strLine
+                            InfoLog(strLogInfo)
                         End If
                     Else
                         If pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.CURRENTUSERS_STARTUP, "", strStartUpTitle, strStartUpTarget, strStartUpCLine, strStartUpIconFile, True, strLine) = False Then
@@ -1486,8 +1486,8 @@ ErrorHandle:
                             strMsg = strMsg & "　スタートアップメニューへの登録に失敗しました。" & vbCrLf
                             MsgBox(strMsg, MsgBoxStyle.Information, Me.Text)
                         Else
-                            strLogInfo2 = "MAKESICON," & strLine
-                            InfoLog(strLogInfo2)
+                            strLogInfo = "MAKESICON," & strLine
+                            InfoLog(strLogInfo)
                         End If
                     End If
                 End If
@@ -1527,8 +1527,8 @@ ErrorHandle:
                             If .Title = "" Then Exit For
                             strLine = ""
                             If pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.ALLUSERS_PROGRAMS, strMakeMenu, .Title, ConvMacro(.AppPath), ConvMacro(.CLine), ConvMacro(.IconInfo), True, strLine) Then
-                                strLogInfo2 = "MAKESICON," & strLine
-                                strMenuInfo = strMenuInfo & strLogInfo2 & vbCrLf
+                                strLogInfo = "MAKESICON," & strLine
+                                strMenuInfo = strMenuInfo & strLogInfo & vbCrLf
                             End If
                         End With
                     Next
@@ -1566,8 +1566,8 @@ ErrorHandle:
                     ' arguments and icon. With fewer, reading strArgv(3) raises, and ErrorHandle
                     ' rolls the install back.
                     If pclsFiles.MakeShortCutMenu(FileSystemHelper.ShortcutLocation.ALLUSERS_DESKTOP, "", strArgv(0), ConvMacro(strArgv(1)), ConvMacro(strArgv(2)), ConvMacro(strArgv(3)), True, strLine) Then
-                        strLogInfo2 = "MAKESICON," & strLine
-                        InfoLog(strLogInfo2)
+                        strLogInfo = "MAKESICON," & strLine
+                        InfoLog(strLogInfo)
                     End If
                 End If
             End If
@@ -1653,8 +1653,8 @@ ErrorHandle:
             ' This APPTITLE line is what the /uninstall branch searches for, reading backward, to
             ' learn the title and main file. The loops below also use this exact text to recognise
             ' older logs from the same product.
-            strLogInfo2 = "APPTITLE," & psttSetup.AppTitle & "," & psttSetup.SetupFilename
-            InfoLog(strLogInfo2)
+            strLogInfo = "APPTITLE," & psttSetup.AppTitle & "," & psttSetup.SetupFilename
+            InfoLog(strLogInfo)
 
             Dim strLogFilename As String = pclsFiles.GetFileInfo(pstrSetupLogFilename, FileSystemHelper.FileInfoItem.Name)
             If psttSetup.AddinFlg = True Then
@@ -1693,7 +1693,7 @@ ErrorHandle:
                         ' belongs to an earlier install of this product, so it is deleted. This
                         ' leaves one log per product and folder. If that old log mentions the
                         ' all-users 秀丸リマインダ startup link, the link is deleted too.
-                        If InStr(1, strTempLogText, strLogInfo2) <> 0 Then
+                        If InStr(1, strTempLogText, strLogInfo) <> 0 Then
                             If InStr(1, strTempLogText, strReminderStartupLink, CompareMethod.Text) <> 0 Then pclsFiles.DeleteFile(strReminderStartupLink, FileSystemHelper.FILEDELETEMODE.NoMessage)
                             pclsFiles.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
                         End If
@@ -1716,7 +1716,7 @@ ErrorHandle:
                     If pclsFiles.CheckFile(strLogFilename) Then
                         strTempLogText = ""
                         strTempLogText = pclsFiles.TextFileReadAll(strLogFilename, FileSystemHelper.FILEENCODETYPE.SHIFTJIS)
-                        If InStr(1, strTempLogText, strLogInfo2) <> 0 Then
+                        If InStr(1, strTempLogText, strLogInfo) <> 0 Then
                             pclsFiles.DeleteFile(strLogFilename, FileSystemHelper.FILEDELETEMODE.NoMessage)
                         End If
                     End If

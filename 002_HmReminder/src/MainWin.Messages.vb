@@ -188,7 +188,7 @@ Partial Public Class MainWin
         pbolTimerResult = False
         If psttEnvInfo.PowerModeOpt = 1 Then Exit Sub
         frmSuspendInfoWin.ShowDialog()
-        If frmSuspendInfoWin.pbolResult Then
+        If frmSuspendInfoWin.mbolResult Then
             Application.SetSuspendState(IIf(psttEnvInfo.PowerModeOpt = 3, PowerState.Hibernate, PowerState.Suspend), False, False)
         End If
     End Sub

@@ -316,7 +316,7 @@ Module basMainCode
         pclsMF.ErrorFileName = pstrErrorFilename
         InfoLog("秀丸リマインダが起動されました。", pstrLogFilename)
         pclsTK.GetAccountList(psttTKInfo.AccountList)
-        psttTKInfo.DefAccount = pclsTK.DefalutUser
+        psttTKInfo.DefAccount = pclsTK.DefaultUser
 
         pstrHelpFilename = My.Application.Info.DirectoryPath & "\HmReminder.chm"
         pstrTmpFolder = pclsMF.GetTempPath(True)

@@ -12,16 +12,16 @@ Module basRetryCode
 
     ''' <summary>
     ''' A slot is free when its RemID is empty; an untouched String slot is Nothing, which VB
-    ''' compares equal to "", so every slot starts free. Every loop here scans slots 0 to 1999.
+    ''' compares equal to "", so every slot starts free. Every loop here scans slots 0 to ALLREMCOUNT - 1.
     ''' </summary>
-    Public psttRetryList(2000) As RetryList
+    Public psttRetryList(ALLREMCOUNT) As RetryList
 
     '処理が成功したらリトライ情報をクリアする
     Public Sub ClearRetry(RemID As String)
         Dim i As Integer
 
         ' Only the first matching slot is cleared; the emptied slot can be reused by SetRetry.
-        For i = 0 To 1999
+        For i = 0 To ALLREMCOUNT - 1
             If RemID = psttRetryList(i).RemID Then
                 psttRetryList(i).RemID = ""
                 psttRetryList(i).Count = 0
@@ -40,7 +40,7 @@ Module basRetryCode
         iNumNew = -1
         ' iNumNew is overwritten by each free slot seen, so it ends on the last free slot scanned
         ' before both indexes are known, or before the loop ends.
-        For i = 0 To 1999
+        For i = 0 To ALLREMCOUNT - 1
             If psttRetryList(i).RemID = "" Then
                 iNumNew = i
             End If
@@ -68,7 +68,7 @@ Module basRetryCode
         Dim iCount As Integer
 
         iCount = 0
-        For i = 0 To 1999
+        For i = 0 To ALLREMCOUNT - 1
             If RemID = psttRetryList(i).RemID Then
                 iCount = psttRetryList(i).Count
                 Exit For
@@ -88,7 +88,7 @@ Module basRetryCode
         Dim i As Integer
 
         IsRetry = False
-        For i = 0 To 1999
+        For i = 0 To ALLREMCOUNT - 1
             If psttRetryList(i).RemID <> "" Then
                 If psttRetryList(i).Count > 0 Then
                     IsRetry = True
@@ -104,7 +104,7 @@ Module basRetryCode
 
         ' An unknown ID gives 0 here, and Nothing (Date.MinValue) from GetRetryDate.
         GetRetryCount = 0
-        For i = 0 To 1999
+        For i = 0 To ALLREMCOUNT - 1
             If psttRetryList(i).RemID = RemID Then
                 GetRetryCount = psttRetryList(i).Count
                 Exit For
@@ -117,7 +117,7 @@ Module basRetryCode
         Dim i As Integer
 
         GetRetryDate = Nothing
-        For i = 0 To 1999
+        For i = 0 To ALLREMCOUNT - 1
             If psttRetryList(i).RemID = RemID Then
                 GetRetryDate = psttRetryList(i).RunDate
                 Exit For

@@ -108,7 +108,7 @@ Public Class clsTuruKame
         ' Read through pclsREG, which closes the key again (see RegistryHelper.SetValue). The ""
         ' default covers a missing value or key, so both cases return "".
         pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
-        pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+        pclsREG.SubKey = REGKEY_TURUKAME_CONF
         pclsREG.GetValue("TuruKameDir", "", strBuf)
         AppPath = strBuf
         If AppPath = "" Then
@@ -303,14 +303,14 @@ Public Class clsTuruKame
         Set(ByVal Value As String)
             ' The key is set on every access rather than assumed from an earlier call.
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
-            pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+            pclsREG.SubKey = REGKEY_TURUKAME_CONF
             pclsREG.SetValue("LastError", Value)
         End Set
         Get
             Dim strBuf As String = ""
 
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
-            pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+            pclsREG.SubKey = REGKEY_TURUKAME_CONF
             If pclsREG.GetValue("LastError", "", strBuf) = False Then
                 Return ""
             Else
@@ -324,7 +324,7 @@ Public Class clsTuruKame
             Dim lngBuf As Integer = 0
 
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
-            pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+            pclsREG.SubKey = REGKEY_TURUKAME_CONF
             ' Stored as 1 or 0. The Get treats only 1 as True, and any other value or a failed
             ' read as False.
             If Value = True Then
@@ -338,7 +338,7 @@ Public Class clsTuruKame
             Dim lngBuf As Integer = 0
 
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
-            pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+            pclsREG.SubKey = REGKEY_TURUKAME_CONF
             If pclsREG.GetValue("TransErrClose", "", lngBuf) = False Then
                 Return False
             End If
@@ -360,7 +360,7 @@ Public Class clsTuruKame
             Dim strBuf As String = ""
 
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
-            pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+            pclsREG.SubKey = REGKEY_TURUKAME_CONF
             If pclsREG.GetValue("HomeDir", "", strBuf) = False Then
                 Return ""
             Else
@@ -512,21 +512,21 @@ Public Class clsTuruKame
     ' * @date    2014/06/25
     ' * @version 4.0.5.06
     ' */
-    Public ReadOnly Property DefalutUser As String
+    Public ReadOnly Property DefaultUser As String
 
         Get
             Dim strBuf As String = ""
 
-            DefalutUser = ""
+            DefaultUser = ""
 
             pclsREG.HKEY = RegistryHelper.REGTOPKEY.HKEY_CURRENT_USER
-            pclsREG.SubKey = "Software\Evdeza\TuruKame\Config"
+            pclsREG.SubKey = REGKEY_TURUKAME_CONF
             pclsREG.GetValue("DefaultUser", "", strBuf)
 
             ' Returns whatever strBuf holds after the read. It starts as "".
-            DefalutUser = strBuf
+            DefaultUser = strBuf
 
-            Return DefalutUser
+            Return DefaultUser
         End Get
     End Property
 

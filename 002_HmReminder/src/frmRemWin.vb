@@ -1045,7 +1045,7 @@ Public Class frmRemWin
         End If
 
         pclsTK.GetAccountList(psttTKInfo.AccountList)
-        psttTKInfo.DefAccount = pclsTK.DefalutUser
+        psttTKInfo.DefAccount = pclsTK.DefaultUser
 
         ' *************************************************************************
         ' **** フォーム上の各コントロールに対する、一般的なプロパティセットを行う

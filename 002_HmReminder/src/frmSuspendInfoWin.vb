@@ -1,14 +1,14 @@
 Public Class frmSuspendInfoWin
     Private mstrOrgTitle As String = ""
     Private mintSTime As Integer = 0
-    Public pbolResult As Boolean = False
+    Public mbolResult As Boolean = False
 
     Private Sub frmSuspendInfoWin_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim strMsg As String = ""
         Dim strPower As String = ""
 
         mintSTime = 0
-        pbolResult = False
+        mbolResult = False
 
         ' Any other value leaves strPower empty.
         Select Case psttEnvInfo.PowerModeOpt
@@ -65,14 +65,14 @@ Public Class frmSuspendInfoWin
     End Sub
 
     Private Sub OkKey_Click(sender As Object, e As EventArgs) Handles OkKey.Click
-        pbolResult = True
+        mbolResult = True
         CloseTimer.Enabled = False
-        ' Hiding keeps the form alive, so the caller can still read pbolResult.
+        ' Hiding keeps the form alive, so the caller can still read mbolResult.
         Hide()
     End Sub
 
     Private Sub CancelKey_Click(sender As Object, e As EventArgs) Handles CancelKey.Click
-        pbolResult = False
+        mbolResult = False
         CloseTimer.Enabled = False
         Hide()
     End Sub

@@ -369,7 +369,7 @@ Public Class ToolWindowTests
         pdateRunRem = Now.AddMinutes(-5)
         WhenOpen(Of frmSuspendInfoWin)("キャンセル", Sub(f) Return)
         MyProject.Forms.MainWin.CheckSuspendReturn()
-        Assert.False(MyProject.Forms.frmSuspendInfoWin.pbolResult)
+        Assert.False(MyProject.Forms.frmSuspendInfoWin.mbolResult)
         Assert.False(pbolTimerResult)
         ' The answer stops the countdown, so it cannot answer OK later; the next question counts again.
         Assert.False(MyProject.Forms.frmSuspendInfoWin.CloseTimer.Enabled)
